@@ -1,0 +1,602 @@
+internal partial class Module1 {
+    internal static unsafe int bmk(CAutoProtectInfo* p, int nTimeout) {
+        int result = 1;
+        if (*(int*)((nint)p + 8) != 1) {
+            return 0;
+        }
+        switch (nTimeout) {
+            case 1:
+                *(int*)((nint)p + 12) = 0;
+                break;
+            case 10:
+                *(int*)((nint)p + 12) = 1;
+                break;
+            case 30:
+                *(int*)((nint)p + 12) = 2;
+                break;
+            case 60:
+                *(int*)((nint)p + 12) = 3;
+                break;
+            case 120:
+                *(int*)((nint)p + 12) = 4;
+                break;
+            case 180:
+                *(int*)((nint)p + 12) = 5;
+                break;
+            case 240:
+                *(int*)((nint)p + 12) = 6;
+                break;
+            case 300:
+                *(int*)((nint)p + 12) = 7;
+                break;
+            default:
+                result = 0;
+                break;
+        }
+        return result;
+}
+    internal static unsafe int bml(CAutoProtectInfo* p) {
+        *(int*)((nint)p + 16) = (int)GetTickCount();
+        return 1;
+    }
+    internal static unsafe int bmm(CAutoProtectInfo* p) {
+        uint timeoutMs = 0u;
+        if (bmj(p) == 0) {
+            return 0;
+        }
+        switch (*(int*)((nint)p + 12)) {
+            case 0:
+                timeoutMs = 60000u;
+                break;
+            case 1:
+                timeoutMs = 600000u;
+                break;
+            case 2:
+                timeoutMs = 1800000u;
+                break;
+            case 3:
+                timeoutMs = 3600000u;
+                break;
+            case 4:
+                timeoutMs = 7200000u;
+                break;
+            case 5:
+                timeoutMs = 10800000u;
+                break;
+            case 6:
+                timeoutMs = 14400000u;
+                break;
+            case 7:
+                timeoutMs = 18000000u;
+                break;
+        }
+        uint now = GetTickCount();
+        uint start = (uint)(*(int*)((nint)p + 16));
+        if (start > now) {
+            now = uint.MaxValue - start + now;
+            *(int*)((nint)p + 16) = 0;
+        }
+        int expired;
+        if ((uint)((int)now - *(int*)((nint)p + 16)) < timeoutMs) {
+            expired = 0;
+        } else {
+            expired = 1;
+        }
+        return expired;
+}
+    internal static unsafe int bmn(CAutoProtectInfo* p, sbyte* pszNewPasswd) {
+        if (*(int*)((nint)p + 8) != 1) {
+            return 0;
+        }
+        if (pszNewPasswd == null) {
+            return 0;
+        }
+        ckj((ATL.dv*)((nint)p + 4), pszNewPasswd);
+        return 1;
+}
+    internal static unsafe int bne(CAppData* p) {
+        uint hModule = (uint)(*(int*)((nint)p + 12));
+        if (hModule != 0u) {
+            FreeLibrary(hModule);
+            *(int*)((nint)p + 12) = 0;
+        }
+        return 1;
+}
+    internal static unsafe int bnf(CAppData* p, CMfpInfoList** ppMfpList) {
+        if (ppMfpList == null) {
+            return 0;
+        }
+        *(int*)ppMfpList = (int)((nint)p + 64);
+        return 1;
+}
+    internal static unsafe int bng(CAppData* p, CMfpInfoList* objMfpList) {
+        blu(objMfpList, (CMfpInfoList*)((nint)p + 64));
+        return 1;
+}
+    internal static unsafe int bnh(CAppData* p, CSearchMIBList** ppSrchList) {
+        if (ppSrchList == null) {
+            return 0;
+        }
+        *(int*)ppSrchList = (int)((nint)p + 96);
+        return 1;
+}
+    internal static unsafe int bni(CAppData* p, CDevUnitList** ppUnitList) {
+        if (ppUnitList == null) {
+            return 0;
+        }
+        *(int*)ppUnitList = (int)((nint)p + 140);
+        return 1;
+}
+    internal static unsafe int bnj(CAppData* p, ATL.ah* strFileName) {
+        ckn(strFileName, (ATL.ah*)((nint)p + 16));
+        return 1;
+}
+    internal static unsafe int bnk(CAppData* p, ATL.ah* strRes) {
+        ckn(strRes, (ATL.ah*)((nint)p + 28));
+        return 1;
+}
+    internal static unsafe int bnl(CAppData* p, ATL.ah* strPlugin) {
+        ckn(strPlugin, (ATL.ah*)((nint)p + 24));
+        return 1;
+}
+    internal static unsafe int bno(CAppData* p, char* pszDocFolderDir) {
+        if (pszDocFolderDir == null) {
+            return 0;
+        }
+        ckn((ATL.ah*)((nint)p + 188), pszDocFolderDir);
+        return 1;
+}
+    internal static unsafe int bnp(CAppData* p, ATL.ah* strDocFolderDir) {
+        ckn(strDocFolderDir, (ATL.ah*)((nint)p + 188));
+        return 1;
+}
+    internal static unsafe int bnq(CAppData* p, char* pszLastBackupDir) {
+        if (pszLastBackupDir == null) {
+            return 0;
+        }
+        ckn((ATL.ah*)((nint)p + 36), pszLastBackupDir);
+        return 1;
+}
+    internal static unsafe int bnr(CAppData* p, ATL.ah* strLastBackupDir) {
+        ckn(strLastBackupDir, (ATL.ah*)((nint)p + 36));
+        return 1;
+}
+    internal static unsafe int bns(CAppData* p, ATL.ah* strReportDir) {
+        ckn(strReportDir, (ATL.ah*)((nint)p + 32));
+        return 1;
+}
+    internal static unsafe int bnt(CAppData* p, int* bVerify) {
+        *bVerify = *(int*)((nint)p + 52);
+        return 1;
+}
+    internal static unsafe int bnu(CAppData* p, int bEncrypt) {
+        *(int*)((nint)p + 56) = bEncrypt;
+        return 1;
+}
+    internal static unsafe int bnv(CAppData* p, int* bEncrypt) {
+        *bEncrypt = *(int*)((nint)p + 56);
+        return 1;
+}
+    internal static unsafe int bnw(CAppData* p) {
+        if (*(int*)((nint)p + 60) != 1) {
+            return 1;
+        }
+        bnx(p);
+        return 1;
+}
+    internal static unsafe int boc(CAppData* p, char* pszLocale) {
+        if (pszLocale == null) {
+            return 0;
+        }
+        System.Globalization.CultureInfo culture = new System.Globalization.CultureInfo(new string(pszLocale));
+        *(int*)((nint)p + 200) = culture.LCID;
+        return 1;
+}
+    internal static unsafe int bof(CAppData* p, tagUTIL_MFPINFOEX* pInfoEx) {
+        CAppData* mfpList = (CAppData*)((nint)p + 64);
+        blr((CMfpInfoList*)mfpList, 0);
+        bls((CMfpInfoList*)mfpList, pInfoEx);
+        if (bln((CMfpInfoList*)mfpList, 0) >= 2) {
+            blt((CMfpInfoList*)mfpList, 0);
+        }
+        blw((CMfpInfoList*)mfpList, 0);
+        return 1;
+}
+    internal static unsafe int bog(CAppData* p) {
+        return *(int*)((nint)p + 196);
+}
+    internal static unsafe int boh(CAppData* p, uint* lcLocale) {
+        *(int*)lcLocale = *(int*)((nint)p + 200);
+        return 1;
+}
+    internal static unsafe void boj(aj* p) {
+        tagUTIL_MFPINFOEX* newData;
+        int count = *(int*)((nint)p + 8);
+        if (count != *(int*)((nint)p + 12)) {
+            newData = null;
+            if (count != 0) {
+                newData = (tagUTIL_MFPINFOEX*)cmn((uint)(count * 956));
+                uint byteCount = (uint)(*(int*)((nint)p + 8) * 956);
+                void* source = (void*)(*(int*)((nint)p + 4));
+                int error = memcpy_s((void*)newData, byteCount, source, byteCount);
+                if (error == 12) {
+                    AfxThrowMemoryException();
+                } else if (error != 0 && error != 80) {
+                    AfxThrowInvalidArgException();
+                }
+            }
+            ckd(*(int*)((nint)p + 4));
+            *(int*)((nint)p + 4) = (int)newData;
+            *(int*)((nint)p + 12) = *(int*)((nint)p + 8);
+        }
+}
+    internal static unsafe void bok(aj* p, int nIndex, int nCount) {
+        int end = nIndex + nCount;
+        if (nIndex >= 0 && nCount >= 0) {
+            int size = *(int*)((nint)p + 8);
+            if (end <= size && end >= nIndex && end >= nCount) {
+                int moveCount = size - end;
+                if (moveCount != 0) {
+                    int data = *(int*)((nint)p + 4);
+                    void* source = (void*)(end * 956 + data);
+                    void* destination = (void*)(nIndex * 956 + data);
+                    uint byteCount = (uint)(moveCount * 956);
+                    int error = memmove_s(destination, byteCount, source, byteCount);
+                    if (error == 12) {
+                        AfxThrowMemoryException();
+                    } else if (error != 0 && error != 80) {
+                        AfxThrowInvalidArgException();
+                    }
+                }
+                *(int*)((nint)p + 8) = *(int*)((nint)p + 8) - nCount;
+                return;
+            }
+        }
+        AfxThrowInvalidArgException();
+}
+    internal static unsafe void bom(aj* p, CArchive* A_0) {
+        if ((*(int*)((nint)A_0 + 24) & 1) == 0) {
+            cls(A_0, (uint)(*(int*)((nint)p + 8)));
+        } else {
+            uint count = clr(A_0);
+            boo(p, (int)count, -1);
+        }
+        boq(A_0, (tagUTIL_MFPINFOEX*)(*(int*)((nint)p + 4)), *(int*)((nint)p + 8));
+}
+    internal static unsafe void boq(CArchive* ar, tagUTIL_MFPINFOEX* pElements, int nCount) {
+        if (nCount != 0 && pElements == null) {
+            AfxThrowInvalidArgException();
+        }
+        uint remaining = (uint)nCount;
+        tagUTIL_MFPINFOEX* cursor = pElements;
+        if ((*(int*)((nint)ar + 24) & 1) == 0) {
+            if (remaining > 0u) {
+                do {
+                    uint chunk = remaining >= 2246321u ? 2246321u : remaining;
+                    uint byteCount = chunk * 956u;
+                    clq(ar, (void*)cursor, byteCount);
+                    remaining = remaining - chunk;
+                    cursor = (tagUTIL_MFPINFOEX*)((nint)cursor + (nint)byteCount);
+                } while (remaining > 0u);
+            }
+        } else {
+            if (remaining > 0u) {
+                do {
+                    uint chunk = remaining >= 2246321u ? 2246321u : remaining;
+                    uint byteCount = chunk * 956u;
+                    if (clp(ar, (void*)cursor, byteCount) != byteCount) {
+                        AfxThrowArchiveException(3, 0);
+                        break;
+                    }
+                    remaining = remaining - chunk;
+                    cursor = (tagUTIL_MFPINFOEX*)((nint)cursor + (nint)byteCount);
+                } while (remaining > 0u);
+            }
+        }
+}
+    internal static unsafe int bou(CDevice* p, int nTransMode, int nPortNo) {
+        *(int*)((nint)p + 8) = nTransMode;
+        *(int*)((nint)p + 12) = nPortNo;
+        if (MTcp_Initialize(nTransMode) != 1) {
+            azl(501u);
+            return 0;
+        }
+        return 1;
+}
+    internal static unsafe int bov(CDevice* p) {
+        boy(p, 1, 0);
+        if (MTcp_Uninitialize() != 1) {
+            azl(502u);
+            return 0;
+        }
+        return 1;
+}
+    internal static unsafe int bpt(CDevice* p) {
+        if (MTcp_IsEnabledHandle(*(int*)((nint)p + 4)) != 1) {
+            return 0;
+        }
+        if (MTcp_KeepConnection(*(int*)((nint)p + 4)) != 1) {
+            uint lastError = (uint)MTcp_GetLastError(*(int*)((nint)p + 4));
+            azm(2400u, 26000u, lastError, 0);
+            return 0;
+        }
+        return 1;
+}
+    internal static unsafe void bpu(CDevice* p, int bTrace) {
+        *(int*)((nint)p + 28) = bTrace;
+}
+    internal static unsafe int brg(CDeviceManager* p, int nMajorVer, int nMinorVer) {
+        int supported;
+        if (nMajorVer >= 4) {
+            supported = 1;
+        } else {
+            supported = 0;
+        }
+        return supported;
+}
+    internal static unsafe int bri(CDeviceManager* p, CDevUnitList* pUnitList) {
+        if (pUnitList == null) {
+            return 0;
+        }
+        *(int*)((nint)p + 8) = (int)pUnitList;
+        return 1;
+}
+    internal static unsafe int brj(CDeviceManager* p, CSearchMIBList* pSrchMIBList) {
+        if (pSrchMIBList == null) {
+            return 0;
+        }
+        *(int*)((nint)p + 12) = (int)pSrchMIBList;
+        return 1;
+}
+    internal static unsafe void brq(CConnectProgressDlg* p, CDataExchange* pDX) {
+        DDX_Control(pDX, 2, (CWnd*)((nint)p + 156));
+        DDX_Control(pDX, 1004, (CWnd*)((nint)p + 272));
+}
+    internal static unsafe AFX_MSGMAP* brr(CConnectProgressDlg* p) {
+        return brs();
+}
+    internal static unsafe int brt(CConnectProgressDlg* p) {
+        cox((CDialog*)p);
+        cly(cmx(GetParent(*(int*)((nint)p + 32))), 0);
+        cly((CWnd*)p, 1);
+        return 1;
+}
+    internal static unsafe int bru(CConnectProgressDlg* p) {
+        cly(cmx(GetParent(*(int*)((nint)p + 32))), 1);
+        return cov((CWnd*)p);
+}
+    internal static unsafe void brv(CConnectProgressDlg* p) {
+        *(int*)((nint)p + 388) = 0;
+        cnb((CWnd*)p);
+}
+    internal static unsafe void brw(CConnectProgressDlg* p) {
+        SetCursor(LoadCursorW(0, 32514));
+        cly((CWnd*)((nint)p + 156), 0);
+        *(int*)((nint)p + 388) = 1;
+        uint restoreWizard;
+        uint backupWizard = (uint)(*(int*)((nint)p + 392));
+        if (backupWizard != 0u) {
+            bfy(backupWizard, 1);
+        }
+        restoreWizard = (uint)(*(int*)((nint)p + 396));
+        if (restoreWizard != 0u) {
+            cdr(restoreWizard, 1);
+        }
+}
+    internal static unsafe int brx(CConnectProgressDlg* p) {
+        bjq((CBaseDialog*)p);
+        return *(int*)((nint)p + 388);
+}
+    internal static unsafe int bry(CConnectProgressDlg* p, CBackupWizard* pObj) {
+        *(int*)((nint)p + 392) = (int)pObj;
+        return 1;
+}
+    internal static unsafe int brz(CConnectProgressDlg* p, CRestoreWizard* pObj) {
+        *(int*)((nint)p + 396) = (int)pObj;
+        return 1;
+}
+    internal static unsafe void bsc(CMfpPassDlg* p, CDataExchange* pDX) {
+        DDX_Text(pDX, 1085, (ATL.ah*)((nint)p + 156));
+        DDX_Text(pDX, 1065, (ATL.ah*)((nint)p + 160));
+        DDX_Text(pDX, 1004, (ATL.ah*)((nint)p + 164));
+        DDX_Control(pDX, 1036, (CWnd*)((nint)p + 168));
+        DDX_Check(pDX, 1063, (int*)((nint)p + 292));
+        ATL.ah* strEdit1037;
+        ATL.ah* strEdit1036 = (ATL.ah*)((nint)p + 284);
+        DDX_Text(pDX, 1036, strEdit1036);
+        DDV_MaxChars(pDX, strEdit1036, 64);
+        DDX_Text(pDX, 1003, (ATL.ah*)((nint)p + 288));
+        DDX_Control(pDX, 1063, (CWnd*)((nint)p + 296));
+        DDX_Control(pDX, 1076, (CWnd*)((nint)p + 412));
+        DDX_Control(pDX, 1037, (CWnd*)((nint)p + 528));
+        strEdit1037 = (ATL.ah*)((nint)p + 644);
+        DDX_Text(pDX, 1037, strEdit1037);
+        DDV_MaxChars(pDX, strEdit1037, 64);
+}
+    internal static unsafe AFX_MSGMAP* bsd(CMfpPassDlg* p) {
+        return bse();
+}
+    internal static unsafe void bsh(CMfpPassDlg* p) {
+        if (SendMessageW(*(int*)((nint)p + 328), 240u, 0u, 0) == 1) {
+            cly((CWnd*)((nint)p + 412), 1);
+            cly((CWnd*)((nint)p + 528), 1);
+        } else {
+            cly((CWnd*)((nint)p + 412), 0);
+            cly((CWnd*)((nint)p + 528), 0);
+        }
+}
+    internal static unsafe void bsl(CGetBoxInfoProgressDlg* p, CDataExchange* pDX) {
+        DDX_Control(pDX, 1171, (CWnd*)((nint)p + 156));
+}
+    internal static unsafe AFX_MSGMAP* bsm(CGetBoxInfoProgressDlg* p) {
+        return bsn();
+}
+    internal static unsafe int bsp(CGetBoxInfoProgressDlg* p) {
+        cly(cmx(GetParent(*(int*)((nint)p + 32))), 1);
+        SendMessageW(*(int*)((nint)p + 188), 1126u, 0u, 0);
+        SendMessageW(*(int*)((nint)p + 188), 1127u, 0u, 0);
+        return cov((CWnd*)p);
+}
+    internal static unsafe int bsq(CGetBoxInfoProgressDlg* p, CBackupWizard* pObj) {
+        *(int*)((nint)p + 272) = (int)pObj;
+        return 1;
+}
+    internal static unsafe int bsw(char* lpSec, char* lpEntry, ATL.ah* strValue) {
+        if (lpSec == null || lpEntry == null) {
+            bta();
+        }
+        return bsx(lpSec, lpEntry, ckk((ATL.ai*)strValue));
+}
+    internal static unsafe void bta() {
+        if (aez == 1) {
+            coz(8088, 0);
+        }
+}
+    internal static unsafe void btb(CException* p) {
+}
+    internal static unsafe int bti(CLocalStorage* p) {
+        if (*(int*)((nint)p + 1050096) == 0) {
+            return 1;
+        }
+        ckd(*(int*)((nint)p + 1050132));
+        *(int*)((nint)p + 1050132) = 0;
+        ckd(*(int*)((nint)p + 1050136));
+        *(int*)((nint)p + 1050136) = 0;
+        ckd(*(int*)((nint)p + 1050140));
+        *(int*)((nint)p + 1050096) = 0;
+        return 1;
+}
+    internal static unsafe int buc(CLocalStorage* p, int bVerify) {
+        *(int*)((nint)p + 1050120) = bVerify;
+        return 1;
+}
+    internal static unsafe void buj(ak* p, CArchive* A_0) {
+        if ((*(int*)((nint)A_0 + 24) & 1) == 0) {
+            cls(A_0, (uint)(*(int*)((nint)p + 8)));
+        } else {
+            uint count = clr(A_0);
+            buq(p, (int)count, -1);
+        }
+        but(A_0, (tagUTIL_BKUPFILEINFO*)(*(int*)((nint)p + 4)), *(int*)((nint)p + 8));
+}
+    internal static unsafe void bun(al* p, CArchive* A_0) {
+        if ((*(int*)((nint)A_0 + 24) & 1) == 0) {
+            cls(A_0, (uint)(*(int*)((nint)p + 8)));
+        } else {
+            uint count = clr(A_0);
+            bul(p, (int)count, -1);
+        }
+        buv(A_0, (tagUTIL_PARTFILEINFO*)(*(int*)((nint)p + 4)), *(int*)((nint)p + 8));
+}
+    internal static unsafe tagUTIL_BKUPFILEINFO* bur(ak* p, int nIndex) {
+        if (nIndex >= 0 && nIndex < *(int*)((nint)p + 8)) {
+            return (tagUTIL_BKUPFILEINFO*)(nIndex * 80 + *(int*)((nint)p + 4));
+        }
+        AfxThrowInvalidArgException();
+        return null;
+}
+    internal static unsafe void but(CArchive* ar, tagUTIL_BKUPFILEINFO* pElements, int nCount) {
+        if (nCount != 0 && pElements == null) {
+            AfxThrowInvalidArgException();
+        }
+        uint remaining = (uint)nCount;
+        tagUTIL_BKUPFILEINFO* cursor = pElements;
+        if ((*(int*)((nint)ar + 24) & 1) == 0) {
+            if (remaining > 0u) {
+                do {
+                    uint chunk = remaining >= 26843545u ? 26843545u : remaining;
+                    uint byteCount = chunk * 80u;
+                    clq(ar, (void*)cursor, byteCount);
+                    remaining = remaining - chunk;
+                    cursor = (tagUTIL_BKUPFILEINFO*)((nint)cursor + (nint)byteCount);
+                } while (remaining > 0u);
+            }
+        } else {
+            if (remaining > 0u) {
+                do {
+                    uint chunk = remaining >= 26843545u ? 26843545u : remaining;
+                    uint byteCount = chunk * 80u;
+                    if (clp(ar, (void*)cursor, byteCount) != byteCount) {
+                        AfxThrowArchiveException(3, 0);
+                        break;
+                    }
+                    remaining = remaining - chunk;
+                    cursor = (tagUTIL_BKUPFILEINFO*)((nint)cursor + (nint)byteCount);
+                } while (remaining > 0u);
+            }
+        }
+}
+    internal static unsafe void buv(CArchive* ar, tagUTIL_PARTFILEINFO* pElements, int nCount) {
+        if (nCount != 0 && pElements == null) {
+            AfxThrowInvalidArgException();
+        }
+        uint remaining = (uint)nCount;
+        tagUTIL_PARTFILEINFO* cursor = pElements;
+        if ((*(int*)((nint)ar + 24) & 1) == 0) {
+            if (remaining > 0u) {
+                do {
+                    uint chunk = remaining >= 7752648u ? 7752648u : remaining;
+                    uint byteCount = chunk * 277u;
+                    clq(ar, (void*)cursor, byteCount);
+                    remaining = remaining - chunk;
+                    cursor = (tagUTIL_PARTFILEINFO*)((nint)cursor + (nint)byteCount);
+                } while (remaining > 0u);
+            }
+        } else {
+            if (remaining > 0u) {
+                do {
+                    uint chunk = remaining >= 7752648u ? 7752648u : remaining;
+                    uint byteCount = chunk * 277u;
+                    if (clp(ar, (void*)cursor, byteCount) != byteCount) {
+                        AfxThrowArchiveException(3, 0);
+                        break;
+                    }
+                    remaining = remaining - chunk;
+                    cursor = (tagUTIL_PARTFILEINFO*)((nint)cursor + (nint)byteCount);
+                } while (remaining > 0u);
+            }
+        }
+}
+    internal static unsafe uint buw(CFrameWnd* p) {
+        return (uint)(*(int*)((nint)p + 200));
+}
+    internal static unsafe CObject* bux() {
+        CMainFrame* frame = (CMainFrame*)@new(288u);
+        bool constructed = false;
+        CMainFrame* result;
+        try {
+            if (frame != null) {
+                result = bvb(frame);
+            } else {
+                result = null;
+            }
+            constructed = true;
+        } finally {
+            if (!constructed) {
+                ___CxxCallUnwindDelDtor((delegate*<void*, void>)(&awg), (void*)frame);
+            }
+        }
+        return (CObject*)result;
+}
+    internal static unsafe CRuntimeClass* buy() {
+        return cpm();
+}
+    internal static unsafe int bvg(CMainFrame* p, uint message, uint wParam, int lParam) {
+        CBkupUtilApp* app = (CBkupUtilApp*)(*(int*)((nint)AfxGetModuleState() + 4));
+        if (message == 3u || message == 5u || message == 78u || message == 273u || message == 287u || message == 288u) {
+            azg(app, 128u, message, 0);
+        }
+        return cpk((CWnd*)p, message, wParam, lParam);
+}
+    internal static unsafe AFX_MSGMAP* bvh(CMainFrame* p) {
+        return bvi();
+}
+    internal static unsafe void bvj(CMainFrame* p, uint nIDEvent) {
+        azg((CBkupUtilApp*)(*(int*)((nint)AfxGetModuleState() + 4)), 256u, 0u, 0);
+        cmg((CWnd*)p);
+}
+    internal static unsafe int bvm(CMainFrame* p) {
+        cpg(*(int*)((nint)p + 32), 783u, 0u, 0, 1, 0);
+        return cpv((CFrameWnd*)p);
+}
+}
