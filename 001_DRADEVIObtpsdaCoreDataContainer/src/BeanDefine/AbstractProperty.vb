@@ -114,8 +114,50 @@ Namespace BeanDefine
     Public MustOverride Function Copy() As AbstractProperty
     Public MustOverride Function Equals(ByVal target As AbstractProperty) As Boolean
 
+    ''' <summary>
+    ''' Reads what a property's GetXml writes into a new property of the type it names. Values go
+    ''' through that property's SetValue, and a missing value element leaves its empty default.
+    ''' </summary>
     Public Shared Function LoadXml(ByVal xmlString As String) As AbstractProperty
-      Return Nothing
+      Dim xmlDoc As New XmlDocument
+      xmlDoc.XmlResolver = Nothing
+      xmlDoc.LoadXml(xmlString)
+      Dim node As XmlElement = xmlDoc.DocumentElement
+      Dim name As String = node.GetAttribute("name")
+      Dim values As XmlNodeList = node.SelectNodes("value")
+      Dim prop As AbstractProperty
+      Select Case node.GetAttribute("type")
+        Case "list"
+          Dim list As New ListProperty(name, "", node.GetAttribute("itemBeanName"))
+          For Each value As XmlNode In values
+            Dim item As New Bean()
+            item.LoadXml(value.InnerXml)
+            list.Add(item)
+          Next
+          Return list
+        Case "bean"
+          ' The nested bean's name is its definition name, as BeanFactory makes it.
+          Dim inner As Bean = Nothing
+          If values.Count > 0 Then
+            inner = New Bean()
+            inner.LoadXml(values(0).InnerXml)
+          End If
+          Return New BeanProperty(name, "", If(inner Is Nothing, "", inner.Name), inner)
+        Case "bool"
+          prop = New BoolProperty(name, "", "", "")
+        Case "yesno"
+          prop = New YesNoProperty(name, "", "", "")
+        Case "int"
+          prop = New IntegerProperty(name, "", "", "")
+        Case "datetime"
+          prop = New DateTimeProperty(name, "", "", "")
+        Case Else
+          prop = New StringProperty(name, "", "", "")
+      End Select
+      If values.Count > 0 Then
+        prop.SetValue(values(0).InnerText)
+      End If
+      Return prop
     End Function
 
     ''' <summary>

@@ -196,7 +196,21 @@ Namespace BeanDefine
       Return sb.ToString()
     End Function
 
+    ''' <summary>
+    ''' Replaces the name and every property with what GetXml wrote, both lists filled in step.
+    ''' </summary>
     Public Sub LoadXml(ByVal xmlString As String)
+      Dim xmlDoc As New XmlDocument
+      xmlDoc.XmlResolver = Nothing
+      xmlDoc.LoadXml(xmlString)
+      Name = xmlDoc.DocumentElement.GetAttribute("name")
+      m_PropertyNameList.Clear()
+      m_PropertyList.Clear()
+      For Each node As XmlNode In xmlDoc.DocumentElement.SelectNodes("property")
+        Dim prop As AbstractProperty = AbstractProperty.LoadXml(node.OuterXml)
+        m_PropertyNameList.Add(prop.Name)
+        m_PropertyList.Add(prop)
+      Next
     End Sub
 
     ''' <summary>

@@ -74,7 +74,8 @@ Namespace BeanDefine
       If target.Name.Equals(Name) = False Then
         Return False
       End If
-      If target.GetValue.Equals(GetValue) = False Then
+      ' The nested beans are compared with Bean.Equals, so a deep copy equals its source.
+      If CType(target.GetValue, Bean).Equals(m_Value) = False Then
         Return False
       End If
       Return True

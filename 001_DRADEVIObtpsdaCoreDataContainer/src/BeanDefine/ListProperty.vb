@@ -161,7 +161,12 @@ Namespace BeanDefine
         Public Overrides Function Equals(ByVal target As AbstractProperty) As Boolean
             If Not target.PropertyType = PropertyType Then Return False
             If Not target.Name.Equals(Name) Then Return False
-            If Not target.GetValue.Equals(GetValue) Then Return False
+            ' Items are compared in order with Bean.Equals, so a copy equals its source.
+            Dim items As List(Of Bean) = CType(target.GetValue, List(Of Bean))
+            If items.Count <> m_valueList.Count Then Return False
+            For i As Integer = 0 To items.Count - 1
+                If Not items(i).Equals(m_valueList(i)) Then Return False
+            Next
             Return True
         End Function
 
