@@ -1,5 +1,7 @@
 using System.Runtime.InteropServices;
 
+namespace DRADEVIO.bt.psda.Plugin.HDDBK
+{
 internal unsafe partial class Module1
 {
     internal unsafe static void bvn(CMainFrame* p, CWnd* pFocusWnd)
@@ -11,15 +13,15 @@ internal unsafe partial class Module1
     internal unsafe static void bvo(CMainFrame* p)
     {
         CBkupUtilApp* app = (CBkupUtilApp*)*(int*)((nint)AfxGetModuleState() + 4);
-        if (azg(app, 1024u, (uint)azj(app), 0) != 0)
+        if (azg(app, 1024u, (uint)CBkupUtilApp_GetWizardEvent(app), 0) != 0)
         {
             bvv(p);
             azg(app, 2u, 0u, 0);
             KillTimer(*(int*)((nint)p + 32), 1u);
             if (DRADEVIO.bt.psda.Plugin.HDDBK.V4CommandHelper.GetActionState((DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)0) != (DRADEVIO.bt.psda.Plugin.HDDBK.ActionState)0)
-                bad(app, (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)0);
+                CBkupUtilApp_DisableWindow(app, (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)0);
             if (DRADEVIO.bt.psda.Plugin.HDDBK.V4CommandHelper.GetActionState((DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)1) != (DRADEVIO.bt.psda.Plugin.HDDBK.ActionState)0)
-                bad(app, (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)1);
+                CBkupUtilApp_DisableWindow(app, (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)1);
             cps((CFrameWnd*)p);
         }
     }
@@ -143,7 +145,7 @@ internal unsafe partial class Module1
     internal unsafe static void bwy(CProcessCore* p, uint nIDEvent)
     {
         CBkupUtilApp* app = (CBkupUtilApp*)*(int*)((nint)AfxGetModuleState() + 4);
-        if (bpt(*(int*)((nint)p + 120)) == 0)
+        if (bpt((CDevice*)*(int*)((nint)p + 120)) == 0)
             azg(app, 2048u, 0u, 0);
     }
 
@@ -293,13 +295,13 @@ internal unsafe partial class Module1
     internal unsafe static void byt(CProtectOffDlg* p)
     {
         int num = *(int*)((nint)p + 160);
-        if (num != 1 && (num != 0 || azp(2016u, 36u, uint.MaxValue) == 6))
+        if (num != 1 && (num != 0 || CBkupUtilApp_AfxMessageBox(2016u, 36u, uint.MaxValue) == 6))
             cpw((CDialog*)p);
     }
 
     internal unsafe static void byu(CProtectOffDlg* p, sbyte* pszPasswd)
     {
-        bmn(*(int*)((nint)p + 156), pszPasswd);
+        bmn((CAutoProtectInfo*)*(int*)((nint)p + 156), pszPasswd);
     }
 
     internal unsafe static void byv(CProtectOffDlg* p)
@@ -328,12 +330,12 @@ internal unsafe partial class Module1
 
     internal unsafe static void bzs(CRestoreView* p) => ccx(*(int*)((nint)p + 196));
 
-    internal unsafe static void bzt(CRestoreView* p) => ccw(*(int*)((nint)p + 196));
+    internal unsafe static void bzt(CRestoreView* p) => ccw((CRestoreWizard*)*(int*)((nint)p + 196));
 
     internal unsafe static void bzu(CRestoreView* p)
     {
-        if (azp(2200u, 292u, uint.MaxValue) != 6)
-            cdw(*(int*)((nint)p + 196));
+        if (CBkupUtilApp_AfxMessageBox(2200u, 292u, uint.MaxValue) != 6)
+            cdw((CRestoreWizard*)*(int*)((nint)p + 196));
         else
             ccv(*(int*)((nint)p + 196), 1, 0u);
     }
@@ -341,7 +343,7 @@ internal unsafe partial class Module1
     internal unsafe static void bzv(CRestoreView* p)
     {
         cgu((CBaseView*)p);
-        cdw(*(int*)((nint)p + 196));
+        cdw((CRestoreWizard*)*(int*)((nint)p + 196));
     }
 
     internal unsafe static int bzx(CRestoreView* p, CRestoreWizard* pRestoreWizard)
@@ -440,7 +442,7 @@ internal unsafe partial class Module1
 
     internal unsafe static AFX_MSGMAP* caz(CRestoreView3* p) => cba();
 
-    internal unsafe static void cbb(CRestoreView3* p) => ccw(*(int*)((nint)p + 196));
+    internal unsafe static void cbb(CRestoreView3* p) => ccw((CRestoreWizard*)*(int*)((nint)p + 196));
 
     internal unsafe static void cbg(CRestoreView4* p, CDataExchange* pDX)
     {
@@ -500,7 +502,7 @@ internal unsafe partial class Module1
 
     internal unsafe static AFX_MSGMAP* cbt(CRestoreView5* p) => cbu();
 
-    internal unsafe static void cbv(CRestoreView5* p) => cda(*(int*)((nint)p + 196));
+    internal unsafe static void cbv(CRestoreView5* p) => cda((CRestoreWizard*)*(int*)((nint)p + 196));
 
     internal unsafe static void cbw(CRestoreView5* p)
     {
@@ -536,8 +538,8 @@ internal unsafe partial class Module1
         cma((CWnd*)p, 1);
         if (cll((ATL.ai*)((nint)p + 388)) <= 0)
         {
-            azl(306u);
-            azo(2213u, 64u);
+            CBkupUtilApp_SetLastErrorCode(306u);
+            CBkupUtilApp_AfxMessageBox(2213u, 64u, uint.MaxValue);
             clz((CWnd*)((nint)p + 272));
         }
         else
@@ -592,25 +594,25 @@ internal unsafe partial class Module1
             return 1;
         if ((nint)hInstance == 27)
         {
-            azl(118u);
-            azo(2011u, 48u);
+            CBkupUtilApp_SetLastErrorCode(118u);
+            CBkupUtilApp_AfxMessageBox(2011u, 48u, uint.MaxValue);
         }
         else if ((nint)hInstance == 31)
         {
-            azl(119u);
-            azo(2010u, 48u);
+            CBkupUtilApp_SetLastErrorCode(119u);
+            CBkupUtilApp_AfxMessageBox(2010u, 48u, uint.MaxValue);
         }
         else
         {
-            azl(120u);
-            azo(2012u, 48u);
+            CBkupUtilApp_SetLastErrorCode(120u);
+            CBkupUtilApp_AfxMessageBox(2012u, 48u, uint.MaxValue);
         }
         return 0;
     }
 
     internal unsafe static int cdb(CRestoreWizard* p, CMfpInfoList* objMfpInfoList)
     {
-        bng(*(int*)((nint)p + 16), objMfpInfoList);
+        bng((CAppData*)*(int*)((nint)p + 16), objMfpInfoList);
         return 1;
     }
 
@@ -635,7 +637,7 @@ internal unsafe partial class Module1
         return 1;
     }
 
-    internal unsafe static int cdl(CRestoreWizard* p, uint* lcLocale) => boh(*(int*)((nint)p + 16), lcLocale);
+    internal unsafe static int cdl(CRestoreWizard* p, uint* lcLocale) => boh((CAppData*)*(int*)((nint)p + 16), lcLocale);
 
     internal unsafe static int cdm(CRestoreWizard* p, ATL.ah* strSaveDir)
     {
@@ -683,7 +685,7 @@ internal unsafe partial class Module1
         return 0;
     }
 
-    internal unsafe static int cdy(CRestoreWizard* p, uint* dwBackupSize) => bae(*(int*)((nint)AfxGetModuleState() + 4), (tagUTIL_BACKUPINFO*)((nint)p + 370), dwBackupSize);
+    internal unsafe static int cdy(CRestoreWizard* p, uint* dwBackupSize) => CBkupUtilApp_GetBackupImageSizeKB((CBkupUtilApp*)*(int*)((nint)AfxGetModuleState() + 4), (tagUTIL_BACKUPINFO*)((nint)p + 370), dwBackupSize);
 
     internal unsafe static int cdz(CRestoreWizard* p, uint* dwDataSize)
     {
@@ -751,4 +753,5 @@ internal unsafe partial class Module1
             cgb(p, (int)clr(A_0), -1);
         cgd(A_0, *(int*)((nint)p + 4), *(int*)((nint)p + 8));
     }
+}
 }

@@ -1,3 +1,4 @@
+namespace DRADEVIO.bt.psda.Plugin.HDDBK {
 internal partial class Module1 {
     internal static unsafe int bmk(CAutoProtectInfo* p, int nTimeout) {
         int result = 1;
@@ -298,7 +299,7 @@ internal partial class Module1 {
         *(int*)((nint)p + 8) = nTransMode;
         *(int*)((nint)p + 12) = nPortNo;
         if (MTcp_Initialize(nTransMode) != 1) {
-            azl(501u);
+            CBkupUtilApp_SetLastErrorCode(501u);
             return 0;
         }
         return 1;
@@ -306,7 +307,7 @@ internal partial class Module1 {
     internal static unsafe int bov(CDevice* p) {
         boy(p, 1, 0);
         if (MTcp_Uninitialize() != 1) {
-            azl(502u);
+            CBkupUtilApp_SetLastErrorCode(502u);
             return 0;
         }
         return 1;
@@ -317,7 +318,7 @@ internal partial class Module1 {
         }
         if (MTcp_KeepConnection(*(int*)((nint)p + 4)) != 1) {
             uint lastError = (uint)MTcp_GetLastError(*(int*)((nint)p + 4));
-            azm(2400u, 26000u, lastError, 0);
+            CBkupUtilApp_SetLastErrorCode(2400u, 26000u, lastError, null);
             return 0;
         }
         return 1;
@@ -380,7 +381,7 @@ internal partial class Module1 {
         }
         restoreWizard = (uint)(*(int*)((nint)p + 396));
         if (restoreWizard != 0u) {
-            cdr(restoreWizard, 1);
+            cdr((CRestoreWizard*)restoreWizard, 1);
         }
 }
     internal static unsafe int brx(CConnectProgressDlg* p) {
@@ -598,5 +599,6 @@ internal partial class Module1 {
     internal static unsafe int bvm(CMainFrame* p) {
         cpg(*(int*)((nint)p + 32), 783u, 0u, 0, 1, 0);
         return cpv((CFrameWnd*)p);
+}
 }
 }
