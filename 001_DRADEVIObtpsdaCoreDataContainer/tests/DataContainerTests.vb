@@ -1,5 +1,3 @@
-Imports System.Text
-
 Public Class DataContainerTests
 
   Private Const SCHEMA As String =

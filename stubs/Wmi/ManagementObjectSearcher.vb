@@ -2,8 +2,6 @@
 ' ManagementObjectSearcher.Get throws NotImplementedException. It answers
 ' "SELECT * FROM Win32_NetworkAdapterConfiguration WHERE MACAddress is not null" from this
 ' machine's real network interfaces: one object per interface that has a hardware address.
-Imports System.Net.NetworkInformation
-
 Namespace System.Management
 
   Public Class ManagementObjectSearcher
