@@ -53,7 +53,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         public void StopRecvThread()
         {
             m_bStop = true;
-            if (m_RecvThread == null || Thread.CurrentThread == m_RecvThread)
+            if (Thread.CurrentThread == m_RecvThread)
             {
                 return;
             }
