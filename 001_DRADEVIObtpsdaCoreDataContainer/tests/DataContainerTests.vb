@@ -118,6 +118,9 @@ Public Class DataContainerTests
     Dim list As New ListProperty("l", "", "Person")
     Assert.False(list.SetValue("text"))
     Assert.True(list.SetValue(New List(Of Bean)))
+    ' Nothing leaves an empty list, which Copy still reads.
+    Assert.True(list.SetValue(Nothing))
+    Assert.Empty(CType(list.Copy(), ListProperty))
   End Sub
 
   <Fact>
@@ -136,6 +139,10 @@ Public Class DataContainerTests
     Dim other As Bean = device.Copy()
     other.SetValue("Port", 81)
     Assert.False(other.Equals(device))
+    ' An empty nested bean compares too.
+    other.SetValue("Owner", Nothing)
+    Assert.True(other.Copy().Equals(other))
+    Assert.False(device.Equals(other))
     Assert.False(BeanFactory.CreateInstanceByBeanName(proxy, "Person").Equals(device))
   End Sub
 
@@ -231,6 +238,12 @@ Public Class DataContainerTests
     Using reader As New StreamReader(CCryptoControl.GetDecryptedStream(file, Encoding.ASCII.GetBytes("k")))
       Assert.Equal("<x>暗号 text</x>", reader.ReadToEnd())
     End Using
+
+    ' A wrong key, or a file that can't be written, throws.
+    Assert.ThrowsAny(Of Security.Cryptography.CryptographicException)(Sub() CCryptoControl.DecryptFile(New MemoryStream, file, "other"))
+    Dim unwritable As String = Path.Combine(TempFile("missing"), "crypt.bin")
+    Assert.ThrowsAny(Of IOException)(Sub() CCryptoControl.EncryptData(New MemoryStream(data), unwritable, "key"))
+    Assert.ThrowsAny(Of IOException)(Sub() CCryptoControl.EncryptDataOld(New MemoryStream(data), unwritable, byteKey))
   End Sub
 
   <Fact>

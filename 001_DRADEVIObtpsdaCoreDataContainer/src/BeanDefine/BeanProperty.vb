@@ -74,8 +74,13 @@ Namespace BeanDefine
       If target.Name.Equals(Name) = False Then
         Return False
       End If
-      ' The nested beans are compared with Bean.Equals, so a deep copy equals its source.
-      If CType(target.GetValue, Bean).Equals(m_Value) = False Then
+      ' The nested beans are compared with Bean.Equals, so a deep copy equals its source. Two
+      ' empty values are equal.
+      Dim value As Bean = CType(target.GetValue, Bean)
+      If value Is Nothing OrElse m_Value Is Nothing Then
+        Return value Is m_Value
+      End If
+      If value.Equals(m_Value) = False Then
         Return False
       End If
       Return True

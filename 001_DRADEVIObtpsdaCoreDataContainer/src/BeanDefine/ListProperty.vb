@@ -31,8 +31,8 @@ Namespace BeanDefine
             Try
                 ' Keeps the caller's list by reference, so later changes to that list show here. A
                 ' value that is not a List(Of Bean) throws, returns False and leaves the old list
-                ' in place. Nothing is stored, and GetXml treats it as empty.
-                m_valueList = CType(value, List(Of Bean))
+                ' in place. Nothing stores a new empty list.
+                m_valueList = If(CType(value, List(Of Bean)), New List(Of Bean))
                 Return True
             Catch ex As Exception
                 Return False

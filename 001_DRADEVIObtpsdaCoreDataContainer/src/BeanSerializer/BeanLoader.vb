@@ -143,8 +143,8 @@ Namespace BeanSerializer
             Try
                 Dim bKey() As Byte = Encoding.ASCII.GetBytes(sPassword)
 
-                ' This overload uses sFileName exactly as given, with no ".xml" to ".bin" change.
-                stream = CCryptoControl.GetDecryptedStream(sFileName, bKey)
+                ' The same ".xml" to ".bin" change as SaveWithAESByPassword, so both use one file.
+                stream = CCryptoControl.GetDecryptedStream(sFileName.Replace(".xml", ".bin"), bKey)
                 xmlDoc.Load(stream)
                 If LoadFromXml(xmlDoc, oBeansProxy, outBean) Then
                     Return outBean

@@ -37,6 +37,7 @@ Public Class CCryptoControl
             encStream.Close()
             encStream.Clear()
         Catch e As Exception
+            Throw
         Finally
             Try
                 Array.Clear(bin, 0, bin.Length)
@@ -95,6 +96,7 @@ Public Class CCryptoControl
             encStream.Clear()
             encStream = Nothing
         Catch e As Exception
+            Throw
         Finally
             Try
                 If Not bin Is Nothing Then
@@ -173,6 +175,7 @@ Public Class CCryptoControl
             deStream = Nothing
             outStream.Position = 0
         Catch e As Exception
+            Throw
         Finally
             Try
                 If Not rm Is Nothing Then

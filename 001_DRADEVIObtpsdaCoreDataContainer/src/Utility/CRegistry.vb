@@ -19,9 +19,12 @@ Public Class CRegistry
         key = myRegistry.OpenSubKey(myRegistryKey)
         If key Is Nothing Then
             key = myRegistry.CreateSubKey(myRegistryKey)
+            key.Close()
             Return Nothing
         Else
-            Return key.GetValue(sItem)
+            Dim value As Object = key.GetValue(sItem)
+            key.Close()
+            Return value
         End If
     End Function
     Public Function HasValue(ByVal sItem As String) As Boolean
@@ -30,6 +33,7 @@ Public Class CRegistry
             Return False
         Else
             Dim sSubKeys As String() = key.GetValueNames()
+            key.Close()
             For Each subkey As String In sSubKeys
                 If subkey.Equals(sItem) Then
                     Return True
@@ -41,6 +45,7 @@ Public Class CRegistry
     Public Sub SetValue(ByVal sItem As String, ByVal value As Object)
         key = myRegistry.CreateSubKey(myRegistryKey)
         key.SetValue(sItem, value)
+        key.Close()
     End Sub
     Public Sub DeleteValue(ByVal sItem As String)
         If GetValue(sItem) Is Nothing Then
@@ -52,14 +57,18 @@ Public Class CRegistry
         End If
     End Sub
     Public Sub DeleteSubKey(ByVal sSubKey As String)
-        If Not myRegistry.OpenSubKey(REDISTRY_DIR & "\" & sSubKey) Is Nothing Then
+        key = myRegistry.OpenSubKey(REDISTRY_DIR & "\" & sSubKey)
+        If Not key Is Nothing Then
+            key.Close()
             myRegistry.DeleteSubKey(REDISTRY_DIR & "\" & sSubKey)
         End If
     End Sub
     Public Sub CreateSubKey(ByVal sSubKey As String)
-        If myRegistry.OpenSubKey(REDISTRY_DIR & "\" & sSubKey) Is Nothing Then
-            myRegistry.CreateSubKey(REDISTRY_DIR & "\" & sSubKey)
+        key = myRegistry.OpenSubKey(REDISTRY_DIR & "\" & sSubKey)
+        If key Is Nothing Then
+            key = myRegistry.CreateSubKey(REDISTRY_DIR & "\" & sSubKey)
         End If
+        key.Close()
     End Sub
 End Class
 End Namespace

@@ -24,6 +24,7 @@ Public Class BeanProxy
         End If
         ReDim Preserve PropertyInfo(length)
         PropertyInfo(length) = pi
+        Return True
     End Function
 End Class
 End Namespace
