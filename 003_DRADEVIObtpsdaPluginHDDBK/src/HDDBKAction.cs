@@ -347,6 +347,11 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
                     if (!LArgs.Result)
                     {
+                        // ロック済みの機器のEditの排他ロック解除
+                        for (int i = 0; i < m_TargetDeviceList.IndexOf(Key); i++)
+                        {
+                            OnDeviceInfoEditLock(this, new EditLockEventArgs(m_TargetDeviceList[i], this.PluginId, this.ExtensionId, this.ActionId, true));
+                        }
                         throw new System.ApplicationException();
                     }
                 }

@@ -246,6 +246,15 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
         }
 
         [Fact]
+        public void Job10_ARefusedLockReleasesTheLocksTakenBeforeIt()
+        {
+            Host host = new Host();
+            host.Action.OnDeviceInfoEditLock += (sender, e) => e.Result = e.Unlock || e.Key != "dev-2";
+            Assert.Throws<ApplicationException>(() => host.Action.Execute(null));
+            Assert.Equal(new[] { "lock dev-1", "lock dev-2", "unlock dev-1" }, host.TakeEvents());
+        }
+
+        [Fact]
         public void XmlArgumentsKeepTheirTypes()
         {
             XMLCommandParser parser = new XMLCommandParser();
