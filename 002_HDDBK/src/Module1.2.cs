@@ -590,7 +590,7 @@ internal unsafe partial class Module1
     internal unsafe static int cda(CRestoreWizard* p)
     {
         HINSTANCE__* hInstance = ShellExecuteW(0, 0, ckk((ATL.ai*)((nint)p + 1051028)), 0, 0, 1);
-        if ((nint)hInstance >= 32)
+        if ((nint)hInstance > 32)
             return 1;
         if ((nint)hInstance == 27)
         {

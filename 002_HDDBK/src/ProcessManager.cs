@@ -60,8 +60,7 @@ public partial class ProcessManager : IDisposable
 		XMLCommandParser xmlCommandParser = new XMLCommandParser();
 		this.m_V4CommandHelper.InitXmlCommandParser(xmlCommandParser, v4Action);
 		xmlCommandParser.CommandName = "GetDeviceCount";
-		this.m_V4CommandHelper.ExecuteCommand(this.m_PipeClient, xmlCommandParser);
-		if (!(bool)xmlCommandParser.Arguments["Result"])
+		if (!this.m_V4CommandHelper.ExecuteCommand(this.m_PipeClient, xmlCommandParser) || !(bool)xmlCommandParser.Arguments["Result"])
 		{
 			return false;
 		}
@@ -91,8 +90,7 @@ public partial class ProcessManager : IDisposable
 		xmlCommandParser.Arguments.Add("Key", text);
 		xmlCommandParser.Arguments.Add("AdministratorPassword", text2);
 		xmlCommandParser.Arguments.Add("IsAdminPasswordSaved", flag);
-		this.m_V4CommandHelper.ExecuteCommand(this.m_PipeClient, xmlCommandParser);
-		return (bool)xmlCommandParser.Arguments["Result"];
+		return this.m_V4CommandHelper.ExecuteCommand(this.m_PipeClient, xmlCommandParser) && (bool)xmlCommandParser.Arguments["Result"];
 	}
 
 	[return: MarshalAs(UnmanagedType.U1)]

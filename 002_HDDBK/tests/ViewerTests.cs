@@ -89,6 +89,8 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
             }
             Assert.False(action.IsAlive());
             Assert.Equal(new[] { "OnExit" }, events);
+            // The ended action's plug-in gives no answer.
+            Assert.False(viewer.GetDeviceCount(V4Action.Restore, &value));
         }
     }
 

@@ -549,7 +549,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             {
                 uint sizeKB = *(uint*)((byte*)pBackupInfo + 115);
                 uint entryCount = *(uint*)((byte*)pBackupInfo + 119);
-                size = (ulong)(sizeKB * 1024u / 1049088u * 16u) + (ulong)(entryCount * 624u + 1049406u) + sizeKB * 1024ul + entryCount * 144u;
+                size = (ulong)(sizeKB * 1024ul / 1049088u * 16u) + (ulong)(entryCount * 624u + 1049406u) + sizeKB * 1024ul + entryCount * 144u;
             }
             else
             {
