@@ -171,11 +171,11 @@ Namespace BeanDefine
       End If
       For Each prop As AbstractProperty In m_PropertyList
         Dim propname As String = prop.Name
-        Dim chklpProp As AbstractProperty = target.GetProperty(propname)
-        If chklpProp Is Nothing Then
+        Dim targetProp As AbstractProperty = target.GetProperty(propname)
+        If targetProp Is Nothing Then
           Return False
         End If
-        If chklpProp.Equals(prop) = False Then
+        If targetProp.Equals(prop) = False Then
           Return False
         End If
       Next

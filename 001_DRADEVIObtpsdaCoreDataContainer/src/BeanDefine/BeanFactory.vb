@@ -13,8 +13,7 @@ Namespace BeanDefine
     Public Shared Function CreateInstanceByBeanName(ByVal _beansProxy As DRADEVIO.bt.psda.Core.DataContainer.XmlProxy.BeansProxy, ByVal beanName As String) As Bean
       For Each _beanProxy As DRADEVIO.bt.psda.Core.DataContainer.XmlProxy.BeanProxy In _beansProxy.BeanList
         If beanName.Equals(_beanProxy.Name) Then
-          Dim o As Bean = CreateInstanceByProxyObject(_beansProxy, _beanProxy)
-          Return o
+          Return CreateInstanceByProxyObject(_beansProxy, _beanProxy)
         End If
       Next
       Return Nothing
@@ -23,8 +22,8 @@ Namespace BeanDefine
       Dim obj As New Bean()
       obj.Name = _beanProxy.Name
       ' Names and properties are added in the same loop step, which keeps the two lists parallel.
-      For prop As Integer = 0 To _beanProxy.PropertyInfo.Length - 1
-        Dim p As DRADEVIO.bt.psda.Core.DataContainer.XmlProxy.PropertyProxy = _beanProxy.PropertyInfo(prop)
+      For index As Integer = 0 To _beanProxy.PropertyInfo.Length - 1
+        Dim p As DRADEVIO.bt.psda.Core.DataContainer.XmlProxy.PropertyProxy = _beanProxy.PropertyInfo(index)
         Dim nam As String = p.Name
         Dim typ As String = p.TypeName
 

@@ -141,7 +141,7 @@ Namespace BeanDefine
                 ' Each item gets its own value element holding exactly one bean's XML, which is
                 ' the shape setListProperty loads back. Bean XML is appended unescaped because it
                 ' is already markup.
-                result.Append(String.Format("<value>{1}</value>", Name, p.GetXml))
+                result.Append(String.Format("<value>{0}</value>", p.GetXml))
             Next
             result.Append("</property>")
             Return result.ToString

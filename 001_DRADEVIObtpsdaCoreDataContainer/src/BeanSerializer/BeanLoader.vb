@@ -68,7 +68,6 @@ Namespace BeanSerializer
                 Return stream
             Catch ex As Exception
                 Return Nothing
-            Finally
             End Try
         End Function
 

@@ -141,7 +141,6 @@ Public Class CCryptoControl
             Return encStream
         Catch e As Exception
             Return Nothing
-        Finally
         End Try
     End Function
 
@@ -221,7 +220,6 @@ Public Class CCryptoControl
             Return deStream
         Catch e As Exception
             Return Nothing
-        Finally
         End Try
     End Function
     Private Shared Sub ResizeKey(ByRef sourceArray As Byte(), ByVal keySize As Integer)

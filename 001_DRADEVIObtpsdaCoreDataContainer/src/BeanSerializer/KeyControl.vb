@@ -41,7 +41,7 @@ Public Class KeyControl
         If macAddress.Length <> 6 Then
             macAddress = GetMacAddressFromNIC()
             If macAddress IsNot Nothing AndAlso macAddress.Length = 6 Then
-                saveMaccAddressToRegistry(macAddress)
+                saveMacAddressToRegistry(macAddress)
             End If
         End If
         Return macAddress
@@ -70,7 +70,7 @@ Public Class KeyControl
             Return data
         End If
     End Function
-    Private Shared Sub saveMaccAddressToRegistry(ByVal data As Byte())
+    Private Shared Sub saveMacAddressToRegistry(ByVal data As Byte())
         Dim reg As New CRegistry("NIC")
         reg.SetValue("MAC", data)
     End Sub
@@ -95,7 +95,6 @@ Public Class KeyControl
             Return ""
         Catch ex As Exception
             Return ""
-        Finally
         End Try
     End Function
     Private Shared Sub shuffleByteForGetData(ByVal target As Byte())
@@ -108,11 +107,11 @@ Public Class KeyControl
 
         For index As Integer = 0 To target.Length \ 2 - 1
 
-            Dim firstint As Integer = index * 2
-            Dim twoints As Integer = firstint + 1
-            Dim temp As Byte = target(firstint)
-            target(firstint) = target(twoints)
-            target(twoints) = temp
+            Dim firstIndex As Integer = index * 2
+            Dim secondIndex As Integer = firstIndex + 1
+            Dim temp As Byte = target(firstIndex)
+            target(firstIndex) = target(secondIndex)
+            target(secondIndex) = temp
         Next
 
     End Sub

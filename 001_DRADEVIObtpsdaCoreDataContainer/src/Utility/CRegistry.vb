@@ -6,14 +6,14 @@ Public Class CRegistry
     Private key As RegistryKey
     Private myRegistryKey As String
 
-    Private Const REDISTRY_DIR As String = "SOFTWARE\SYVOZA JALNEVO\PSDAV4\Core"
+    Private Const REGISTRY_DIR As String = "SOFTWARE\SYVOZA JALNEVO\PSDAV4\Core"
 
     Private Sub New()
         myRegistry = Registry.CurrentUser
     End Sub
     Public Sub New(ByVal subkey As String)
         myRegistry = Registry.CurrentUser
-        myRegistryKey = REDISTRY_DIR & "\" & subkey
+        myRegistryKey = REGISTRY_DIR & "\" & subkey
     End Sub
     Public Function GetValue(ByVal sItem As String) As Object
         key = myRegistry.OpenSubKey(myRegistryKey)
@@ -57,16 +57,16 @@ Public Class CRegistry
         End If
     End Sub
     Public Sub DeleteSubKey(ByVal sSubKey As String)
-        key = myRegistry.OpenSubKey(REDISTRY_DIR & "\" & sSubKey)
+        key = myRegistry.OpenSubKey(REGISTRY_DIR & "\" & sSubKey)
         If Not key Is Nothing Then
             key.Close()
-            myRegistry.DeleteSubKey(REDISTRY_DIR & "\" & sSubKey)
+            myRegistry.DeleteSubKey(REGISTRY_DIR & "\" & sSubKey)
         End If
     End Sub
     Public Sub CreateSubKey(ByVal sSubKey As String)
-        key = myRegistry.OpenSubKey(REDISTRY_DIR & "\" & sSubKey)
+        key = myRegistry.OpenSubKey(REGISTRY_DIR & "\" & sSubKey)
         If key Is Nothing Then
-            key = myRegistry.CreateSubKey(REDISTRY_DIR & "\" & sSubKey)
+            key = myRegistry.CreateSubKey(REGISTRY_DIR & "\" & sSubKey)
         End If
         key.Close()
     End Sub

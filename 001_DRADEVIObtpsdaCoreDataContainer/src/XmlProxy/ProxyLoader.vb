@@ -16,9 +16,9 @@ Public Class ProxyLoader
         doc.XmlResolver = Nothing
         doc.Load(filename)
 
-        Dim currentBeassProxy As BeansProxy = New BeansProxy
-        currentBeassProxy = CType(LoadFromFile(filename, currentBeassProxy), BeansProxy)
-        Return currentBeassProxy
+        Dim currentBeansProxy As BeansProxy = New BeansProxy
+        currentBeansProxy = CType(LoadFromFile(filename, currentBeansProxy), BeansProxy)
+        Return currentBeansProxy
     End Function
     Public Shared Function LoadFromFile(ByVal _FileName As String, ByVal _target As Object) As Object
         Dim fs As FileStream = Nothing
