@@ -85,7 +85,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 			{
 				case "OnNotifyMessage":
 					int NotifyID = (int)args.XMLCommandParser.Arguments["NotificationID"];
-					if(NotifyID != 6)
+					if(NotifyID != (int)NotificationID.ApplicationExit)
 					{
 						throw new System.ApplicationException();
 					}
@@ -194,8 +194,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
                     StringBuilder builder = new StringBuilder();
                     builder.AppendFormat("OnAccess_Start 実行 [{0}]", SDatetime);
-                    string sStatus = builder.ToString();
-                    System.Diagnostics.Trace.WriteLine(sStatus);
+                    System.Diagnostics.Trace.WriteLine(builder.ToString());
 
                     args.V4CommandHelper.SendResponse(args.PipeServer, args.XMLCommandParser);
                     return;
@@ -227,8 +226,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
                     StringBuilder builder1 = new StringBuilder();
                     builder1.AppendFormat("OnAccess_End 実行 [{0}]", EDatetime);
-                    string buff1 = builder1.ToString();
-                    System.Diagnostics.Trace.WriteLine(buff1);
+                    System.Diagnostics.Trace.WriteLine(builder1.ToString());
                     
                     args.V4CommandHelper.SendResponse(args.PipeServer, args.XMLCommandParser);
                     return;
