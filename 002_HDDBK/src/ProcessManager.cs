@@ -82,14 +82,9 @@ public partial class ProcessManager : IDisposable
 		XMLCommandParser xmlCommandParser = new XMLCommandParser();
 		this.m_V4CommandHelper.InitXmlCommandParser(xmlCommandParser, v4Action);
 		xmlCommandParser.CommandName = "OnDeviceInfoChanged";
-		IntPtr intPtr = (IntPtr)((void*)pszKey);
-		string text = Marshal.PtrToStringAnsi(intPtr);
-		intPtr = (IntPtr)((void*)pszAdminPass);
-		string text2 = Marshal.PtrToStringAnsi(intPtr);
-		bool flag = bAdminPassSaved != 0;
-		xmlCommandParser.Arguments.Add("Key", text);
-		xmlCommandParser.Arguments.Add("AdministratorPassword", text2);
-		xmlCommandParser.Arguments.Add("IsAdminPasswordSaved", flag);
+		xmlCommandParser.Arguments.Add("Key", Marshal.PtrToStringAnsi((IntPtr)pszKey));
+		xmlCommandParser.Arguments.Add("AdministratorPassword", Marshal.PtrToStringAnsi((IntPtr)pszAdminPass));
+		xmlCommandParser.Arguments.Add("IsAdminPasswordSaved", bAdminPassSaved != 0);
 		return this.m_V4CommandHelper.ExecuteCommand(this.m_PipeClient, xmlCommandParser) && (bool)xmlCommandParser.Arguments["Result"];
 	}
 
@@ -100,30 +95,30 @@ public partial class ProcessManager : IDisposable
 		{
 			throw new InvalidOperationException();
 		}
-		int num = 0;
-		if (!this.m_V4CommandHelper.SendNotifyCommand(this.m_PipeClient, v4Action, NotificationID.ApplicationExit, ref num))
+		int result = 0;
+		if (!this.m_V4CommandHelper.SendNotifyCommand(this.m_PipeClient, v4Action, NotificationID.ApplicationExit, ref result))
 		{
 			return false;
 		}
 		if (!this.IsActionExecuted())
 		{
-			ProcessManager.PostMessageW(this.m_hMainWnd, 4025U, IntPtr.Zero, IntPtr.Zero);
+			ProcessManager.PostMessageW(this.m_hMainWnd, Module1.WM_APP_CLOSE, IntPtr.Zero, IntPtr.Zero);
 		}
-		return num == 0;
+		return result == 0;
 	}
 
 	public static unsafe void* CreateMutexW(V4Action v4Action)
 	{
-		IntPtr intPtr = Marshal.StringToHGlobalUni(V4CommandHelper.GetMutexName(v4Action));
-		IntPtr intPtr2 = ProcessManager.CreateMutexW(IntPtr.Zero, 0, Marshal.PtrToStringUni(ProcessManager.GlobalLock(intPtr)));
-		ProcessManager.GlobalUnlock(intPtr);
-		ProcessManager.GlobalFree(intPtr);
-		if (intPtr2 == IntPtr.Zero)
+		IntPtr hMutexName = Marshal.StringToHGlobalUni(V4CommandHelper.GetMutexName(v4Action));
+		IntPtr hMutex = ProcessManager.CreateMutexW(IntPtr.Zero, 0, Marshal.PtrToStringUni(ProcessManager.GlobalLock(hMutexName)));
+		ProcessManager.GlobalUnlock(hMutexName);
+		ProcessManager.GlobalFree(hMutexName);
+		if (hMutex == IntPtr.Zero)
 		{
 			return null;
 		}
 		ProcessManager.GetLastError();
-		return intPtr2.ToPointer();
+		return hMutex.ToPointer();
 	}
 
 	public static unsafe int GetHashVal(char* pszPassword, ref string strHashVal)
@@ -132,18 +127,16 @@ public partial class ProcessManager : IDisposable
 		{
 			return 0;
 		}
-		IntPtr intPtr = (IntPtr)((void*)pszPassword);
-		byte[] hashByte = V4CommandHelper.GetHashByte(Marshal.PtrToStringUni(intPtr));
+		byte[] hashByte = V4CommandHelper.GetHashByte(Marshal.PtrToStringUni((IntPtr)pszPassword));
 		StringBuilder stringBuilder = new StringBuilder();
-		for (int i = 0; i < hashByte.Length; i++)
+		foreach (byte b in hashByte)
 		{
-			byte b = hashByte[i];
 			stringBuilder.Append(b.ToString("X2"));
 		}
-		IntPtr intPtr2 = Marshal.StringToHGlobalUni(stringBuilder.ToString());
-		strHashVal = Marshal.PtrToStringUni(ProcessManager.GlobalLock(intPtr2));
-		ProcessManager.GlobalUnlock(intPtr2);
-		ProcessManager.GlobalFree(intPtr2);
+		IntPtr hHashVal = Marshal.StringToHGlobalUni(stringBuilder.ToString());
+		strHashVal = Marshal.PtrToStringUni(ProcessManager.GlobalLock(hHashVal));
+		ProcessManager.GlobalUnlock(hHashVal);
+		ProcessManager.GlobalFree(hHashVal);
 		return 1;
 	}
 
@@ -166,11 +159,11 @@ public partial class ProcessManager : IDisposable
 		{
 			throw new ArgumentException();
 		}
-		int num = this.NotifyMessage(xmlCommandParser);
-		this.m_V4CommandHelper.SendResponse(this.m_PipeServer, xmlCommandParser, num);
-		if (num != 0 && !this.IsActionExecuted())
+		int result = this.NotifyMessage(xmlCommandParser);
+		this.m_V4CommandHelper.SendResponse(this.m_PipeServer, xmlCommandParser, result);
+		if (result != 0 && !this.IsActionExecuted())
 		{
-			ProcessManager.PostMessageW(this.m_hMainWnd, 4025U, IntPtr.Zero, IntPtr.Zero);
+			ProcessManager.PostMessageW(this.m_hMainWnd, Module1.WM_APP_CLOSE, IntPtr.Zero, IntPtr.Zero);
 		}
 	}
 
@@ -180,7 +173,7 @@ public partial class ProcessManager : IDisposable
 		{
 			throw new ArgumentNullException();
 		}
-		ProcessManager.SendMessageW(this.m_hMainWnd, 4026U, IntPtr.Zero, IntPtr.Zero);
+		ProcessManager.SendMessageW(this.m_hMainWnd, Module1.WM_APP_DEVICEMANAGER_EXITED, IntPtr.Zero, IntPtr.Zero);
 	}
 
 	[return: MarshalAs(UnmanagedType.U1)]
@@ -191,14 +184,11 @@ public partial class ProcessManager : IDisposable
 			V4CommandHelper.GetActionState(V4Action.Backup),
 			V4CommandHelper.GetActionState(V4Action.Restore)
 		};
-		using (List<ActionState>.Enumerator enumerator = list.GetEnumerator())
+		foreach (ActionState actionState in list)
 		{
-			while (enumerator.MoveNext())
+			if (actionState != ActionState.None)
 			{
-				if (enumerator.Current != ActionState.None)
-				{
-					return true;
-				}
+				return true;
 			}
 		}
 		return false;
