@@ -16,12 +16,12 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         /// <summary>
         /// Asks the main frame to close.
         /// </summary>
-        private const uint WM_APP_CLOSE = 4025u;
+        internal const uint WM_APP_CLOSE = 4025u;
 
         /// <summary>
         /// Says that the host process (the device manager) has exited.
         /// </summary>
-        private const uint WM_APP_DEVICEMANAGER_EXITED = 4026u;
+        internal const uint WM_APP_DEVICEMANAGER_EXITED = 4026u;
 
         private const int ERROR_ALREADY_EXISTS = 183;
 
@@ -41,7 +41,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         private static extern int GetMessageW(out MSG msg, IntPtr hwnd, uint wMsgFilterMin, uint wMsgFilterMax);
 
         /// <summary>
-        /// The app's document, which azg hands the wizard events on to.
+        /// The app's document, which CBkupUtilApp_OnWizardMessage hands the wizard events on to.
         /// </summary>
         static internal CBkupUtilDoc* m_pDocument;
 
@@ -65,8 +65,8 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             CBkupUtilApp* app = (CBkupUtilApp*)@new(CBKUPUTILAPP_SIZE);
             *(CBkupUtilApp**)((byte*)AfxGetModuleState() + 4) = app;
             ProcessManager processManager = new ProcessManager();
-            dw_op_assign(dw_ctor((dw*)((byte*)app + 2102764)), processManager);
-            CMainFrame* frame = (CMainFrame*)bux();
+            gcroot_op_assign(gcroot_ctor((gcroot*)((byte*)app + 2102764)), processManager);
+            CMainFrame* frame = (CMainFrame*)CMainFrame_new();
             *(IntPtr*)((byte*)frame + 32) = (IntPtr)1;
             afxMainWnd = (CWnd*)frame;
             m_pDocument = (CBkupUtilDoc*)CBkupUtilDoc_new();
@@ -85,11 +85,11 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             {
                 if (msg.message == WM_APP_CLOSE)
                 {
-                    bvo(frame);
+                    CMainFrame_OnClose(frame);
                 }
                 else if (msg.message == WM_APP_DEVICEMANAGER_EXITED)
                 {
-                    bvz(frame, (uint)msg.wParam, (int)msg.lParam);
+                    CMainFrame_OnDeviceManagerExited(frame, (uint)msg.wParam, (int)msg.lParam);
                 }
             }
             processManager.Dispose();
@@ -99,7 +99,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         /// <summary>
         /// The app hands a wizard event on: it records it, then its document handles it.
         /// </summary>
-        static internal int azg(CBkupUtilApp* p, uint dwEventID, uint wParam, int lParam)
+        static internal int CBkupUtilApp_OnWizardMessage(CBkupUtilApp* p, uint dwEventID, uint wParam, int lParam)
         {
             CBkupUtilApp_SetWizardEvent(p, dwEventID, wParam, lParam);
             return CBkupUtilDoc_OnWizardMessage(m_pDocument, dwEventID, wParam, lParam);

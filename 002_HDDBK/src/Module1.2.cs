@@ -4,40 +4,40 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 {
 internal unsafe partial class Module1
 {
-    internal unsafe static void bvn(CMainFrame* p, CWnd* pFocusWnd)
+    internal unsafe static void CMainFrame_OnPaletteChanged(CMainFrame* p, CWnd* pFocusWnd)
     {
-        cpu((CFrameWnd*)p, pFocusWnd);
-        cpg(*(int*)((nint)p + 32), 785u, (uint)(*(int*)((nint)pFocusWnd + 32)), 0, 1, 0);
+        CFrameWnd_OnPaletteChanged((CFrameWnd*)p, pFocusWnd);
+        CWnd_SendMessageToDescendants(*(int*)((nint)p + 32), 785u, (uint)(*(int*)((nint)pFocusWnd + 32)), 0, 1, 0);
     }
 
-    internal unsafe static void bvo(CMainFrame* p)
+    internal unsafe static void CMainFrame_OnClose(CMainFrame* p)
     {
         CBkupUtilApp* app = (CBkupUtilApp*)*(int*)((nint)AfxGetModuleState() + 4);
-        if (azg(app, 1024u, (uint)CBkupUtilApp_GetWizardEvent(app), 0) != 0)
+        if (CBkupUtilApp_OnWizardMessage(app, 1024u, (uint)CBkupUtilApp_GetWizardEvent(app), 0) != 0)
         {
             bvv(p);
-            azg(app, 2u, 0u, 0);
+            CBkupUtilApp_OnWizardMessage(app, 2u, 0u, 0);
             KillTimer(*(int*)((nint)p + 32), 1u);
             if (DRADEVIO.bt.psda.Plugin.HDDBK.V4CommandHelper.GetActionState((DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)0) != (DRADEVIO.bt.psda.Plugin.HDDBK.ActionState)0)
                 CBkupUtilApp_DisableWindow(app, (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)0);
             if (DRADEVIO.bt.psda.Plugin.HDDBK.V4CommandHelper.GetActionState((DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)1) != (DRADEVIO.bt.psda.Plugin.HDDBK.ActionState)0)
                 CBkupUtilApp_DisableWindow(app, (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)1);
-            cps((CFrameWnd*)p);
+            CFrameWnd_OnClose((CFrameWnd*)p);
         }
     }
 
-    internal unsafe static int bvp(CMainFrame* p)
+    internal unsafe static int CMainFrame_OnQueryEndSession(CMainFrame* p)
     {
         CBkupUtilApp* app = (CBkupUtilApp*)*(int*)((nint)AfxGetModuleState() + 4);
-        if (cpt((CFrameWnd*)p) == 0)
+        if (CFrameWnd_OnQueryEndSession((CFrameWnd*)p) == 0)
             return 0;
-        return (azg(app, 512u, 0u, 0) == 1) ? 1 : 0;
+        return (CBkupUtilApp_OnWizardMessage(app, 512u, 0u, 0) == 1) ? 1 : 0;
     }
 
-    internal unsafe static int bvq(CMainFrame* p, uint wParam, int lParam)
+    internal unsafe static int CMainFrame_OnPowerBroadcast(CMainFrame* p, uint wParam, int lParam)
     {
         CBkupUtilApp* app = (CBkupUtilApp*)*(int*)((nint)AfxGetModuleState() + 4);
-        if (wParam == 0 && azg(app, 512u, 0u, 0) != 1)
+        if (wParam == 0 && CBkupUtilApp_OnWizardMessage(app, 512u, 0u, 0) != 1)
             return 1112363332;
         return 1;
     }
@@ -65,7 +65,7 @@ internal unsafe partial class Module1
         return 0;
     }
 
-    internal unsafe static int bvz(CMainFrame* p, uint wParam, int lParam)
+    internal unsafe static int CMainFrame_OnDeviceManagerExited(CMainFrame* p, uint wParam, int lParam)
     {
         ExitProcess(0);
         return 0;
@@ -85,37 +85,37 @@ internal unsafe partial class Module1
         return 0;
     }
 
-    internal unsafe static CObject* bwc()
+    internal unsafe static CObject* CTopMenuView_new()
     {
         CTopMenuView* memory = (CTopMenuView*)@new(512u);
         bool constructed = false;
         CTopMenuView* view;
         try
         {
-            view = (memory != null) ? bwg(memory) : null;
+            view = (memory != null) ? CTopMenuView_ctor(memory) : null;
             constructed = true;
         }
         finally
         {
             if (!constructed)
-                ___CxxCallUnwindDelDtor((delegate*<void*, void>)&awg, memory);
+                ___CxxCallUnwindDelDtor((delegate*<void*, void>)&operator__delete, memory);
         }
         return (CObject*)view;
     }
 
-    internal unsafe static CRuntimeClass* bwd() => cgk();
+    internal unsafe static CRuntimeClass* CTopMenuView_GetThisClass() => cgk();
 
-    internal unsafe static void bwj(CTopMenuView* p, CDataExchange* pDX)
+    internal unsafe static void CTopMenuView_DoDataExchange(CTopMenuView* p, CDataExchange* pDX)
     {
         DDX_Control(pDX, 1005, (CWnd*)((nint)p + 196));
         DDX_Control(pDX, 1009, (CWnd*)((nint)p + 352));
     }
 
-    internal unsafe static void bwk(CTopMenuView* p) => cgp((CBaseView*)p);
+    internal unsafe static void CTopMenuView_OnInitialUpdate(CTopMenuView* p) => CBaseView_OnInitialUpdate((CBaseView*)p);
 
-    internal unsafe static AFX_MSGMAP* bwl(CTopMenuView* p) => bwm();
+    internal unsafe static AFX_MSGMAP* CTopMenuView_GetMessageMap(CTopMenuView* p) => CTopMenuView_GetThisMessageMap();
 
-    internal unsafe static int bwp(CTopMenuView* p, uint dwEventID, uint wParam, int lParam) => cgx((CBaseView*)p, dwEventID, wParam, lParam);
+    internal unsafe static int CTopMenuView_OnWizardMessage(CTopMenuView* p, uint dwEventID, uint wParam, int lParam) => CBaseView_OnWizardMessage((CBaseView*)p, dwEventID, wParam, lParam);
 
     internal unsafe static int bwq(CTopMenuView* p, uint wParam, int lParam)
     {
@@ -134,97 +134,97 @@ internal unsafe partial class Module1
     internal unsafe static int bws(CTopMenuView* p)
     {
         bvt((CMainFrame*)AfxGetMainWnd(), (int*)((nint)p + 508));
-        ckv(AfxGetMainWnd(), 5);
+        CWnd_ShowWindow(AfxGetMainWnd(), 5);
         UpdateWindow(*(int*)((nint)AfxGetMainWnd() + 32));
-        clz(AfxGetMainWnd());
+        CWnd_SetFocus(AfxGetMainWnd());
         return 1;
     }
 
-    internal unsafe static AFX_MSGMAP* bww(CProcessCore* p) => bwx();
+    internal unsafe static AFX_MSGMAP* CProcessCore_GetMessageMap(CProcessCore* p) => CProcessCore_GetThisMessageMap();
 
-    internal unsafe static void bwy(CProcessCore* p, uint nIDEvent)
+    internal unsafe static void CProcessCore_OnTimer(CProcessCore* p, uint nIDEvent)
     {
         CBkupUtilApp* app = (CBkupUtilApp*)*(int*)((nint)AfxGetModuleState() + 4);
-        if (bpt((CDevice*)*(int*)((nint)p + 120)) == 0)
-            azg(app, 2048u, 0u, 0);
+        if (CDevice_KeepConnection((CDevice*)*(int*)((nint)p + 120)) == 0)
+            CBkupUtilApp_OnWizardMessage(app, 2048u, 0u, 0);
     }
 
-    internal unsafe static int bxe(CProcessCore* p, an* aMediaInfo, int* nMediaNum)
+    internal unsafe static int CProcessCore_GetMediaInfo(CProcessCore* p, an* aMediaInfo, int* nMediaNum)
     {
         if (*(int*)((nint)p + 140) == 0)
             return 0;
-        return (bph(*(int*)((nint)p + 120), aMediaInfo, nMediaNum) != 0) ? 1 : 0;
+        return (CDevice_GetMediaInfo(*(int*)((nint)p + 120), aMediaInfo, nMediaNum) != 0) ? 1 : 0;
     }
 
-    internal unsafe static int bxm(CProcessCore* p, tagUTIL_DEVICEINFO* deviceInfo)
+    internal unsafe static int CProcessCore_GetDeviceInfo(CProcessCore* p, tagUTIL_DEVICEINFO* deviceInfo)
     {
         if (*(int*)((nint)p + 140) == 0)
             return 0;
-        return (bpy(*(int*)((nint)p + 120), deviceInfo) != 0) ? 1 : 0;
+        return (CDevice_GetDeviceInfo(*(int*)((nint)p + 120), deviceInfo) != 0) ? 1 : 0;
     }
 
-    internal unsafe static int bxr(tagMTCP_COMMSTATE* commstate)
+    internal unsafe static int CommStateCallback(tagMTCP_COMMSTATE* commstate)
     {
         bool flag = true;
         AfxGetMainWnd();
-        CProcessCore* lastTickField = (CProcessCore*)((nint)aji + 1024);
+        CProcessCore* lastTickField = (CProcessCore*)((nint)m_pProcessCore + 1024);
         int lastTick = *(int*)lastTickField;
         uint lastTickValue = (uint)lastTick;
         if (GetTickCount() - lastTickValue >= 450)
         {
             *(int*)lastTickField = lastTick + 450;
-            if (ahi != null)
+            if (m_pConnectProgressDlg != null)
             {
-                int nextPos = SendMessageW(*(int*)((nint)ahi + 304), 1032u, 0u, 0) + 1;
-                int maxPos = *(int*)((nint)aji + 1020);
+                int nextPos = SendMessageW(*(int*)((nint)m_pConnectProgressDlg + 304), 1032u, 0u, 0) + 1;
+                int maxPos = *(int*)((nint)m_pProcessCore + 1020);
                 int newPos = (nextPos >= maxPos) ? maxPos : nextPos;
-                SendMessageW(*(int*)((nint)ahi + 304), 1026u, (uint)newPos, 0);
+                SendMessageW(*(int*)((nint)m_pConnectProgressDlg + 304), 1026u, (uint)newPos, 0);
             }
         }
-        if (ahi != null)
-            flag = brx(ahi) == 0;
+        if (m_pConnectProgressDlg != null)
+            flag = CConnectProgressDlg_IsCanceled(m_pConnectProgressDlg) == 0;
         return flag ? 1 : 0;
     }
 
-    internal unsafe static int bxs(int nStatus)
+    internal unsafe static int StatusCallback(int nStatus)
     {
         bool flag = true;
         AfxGetMainWnd();
-        *(int*)((nint)aji + 160) = nStatus;
-        if (ahi != null)
-            flag = brx(ahi) == 0;
+        *(int*)((nint)m_pProcessCore + 160) = nStatus;
+        if (m_pConnectProgressDlg != null)
+            flag = CConnectProgressDlg_IsCanceled(m_pConnectProgressDlg) == 0;
         return flag ? 1 : 0;
     }
 
-    internal unsafe static int bxw(CBackupManager* p, tagUTIL_MFPINFO* mi, char* pszPassword, int bSavePassword, int* nErrSec)
+    internal unsafe static int CBackupManager_Connect(CBackupManager* p, tagUTIL_MFPINFO* mi, char* pszPassword, int bSavePassword, int* nErrSec)
     {
-        if (bxc((CProcessCore*)p, mi, pszPassword, bSavePassword, nErrSec) == 0)
+        if (CProcessCore_Connect((CProcessCore*)p, mi, pszPassword, bSavePassword, nErrSec) == 0)
             return 0;
         if (boz(*(int*)((nint)p + 120)) == 0)
         {
             *nErrSec = 5;
-            bxd((CProcessCore*)p);
+            CProcessCore_Disconnect((CProcessCore*)p);
             return 0;
         }
-        if (bpb(*(int*)((nint)p + 120), (byte*)((nint)p + 992), 10) == 0)
+        if (CDevice_BeginBackup(*(int*)((nint)p + 120), (byte*)((nint)p + 992), 10) == 0)
         {
             *nErrSec = 6;
-            bxd((CProcessCore*)p);
+            CProcessCore_Disconnect((CProcessCore*)p);
             return 0;
         }
         return 1;
     }
 
-    internal unsafe static int bxx(CBackupManager* p)
+    internal unsafe static int CBackupManager_Disconnect(CBackupManager* p)
     {
         if (*(int*)((nint)p + 140) == 0)
             return 0;
-        if (bpd(*(int*)((nint)p + 120), (byte*)((nint)p + 992), 10) == 0)
+        if (CDevice_EndBackup(*(int*)((nint)p + 120), (byte*)((nint)p + 992), 10) == 0)
         {
-            bxd((CProcessCore*)p);
+            CProcessCore_Disconnect((CProcessCore*)p);
             return 0;
         }
-        return bxd((CProcessCore*)p);
+        return CProcessCore_Disconnect((CProcessCore*)p);
     }
 
     internal unsafe static int bxy(CBackupManager* p, int nID)
@@ -236,35 +236,35 @@ internal unsafe partial class Module1
         return (bpf(*(int*)((nint)p + 120), nID, (byte*)((nint)p + 992), 10) != 0) ? 1 : 0;
     }
 
-    internal unsafe static int byf(CRestoreManager* p, tagUTIL_MFPINFO* mi, char* pszPassword, int bSavePassword, int* nErrSec)
+    internal unsafe static int CRestoreManager_Connect(CRestoreManager* p, tagUTIL_MFPINFO* mi, char* pszPassword, int bSavePassword, int* nErrSec)
     {
-        if (bxc((CProcessCore*)p, mi, pszPassword, bSavePassword, nErrSec) == 0)
+        if (CProcessCore_Connect((CProcessCore*)p, mi, pszPassword, bSavePassword, nErrSec) == 0)
             return 0;
         if (bpa(*(int*)((nint)p + 120)) == 0)
         {
             *nErrSec = 5;
-            bxd((CProcessCore*)p);
+            CProcessCore_Disconnect((CProcessCore*)p);
             return 0;
         }
-        if (bpc(*(int*)((nint)p + 120), (byte*)((nint)p + 992), 10) == 0)
+        if (CDevice_BeginRestore(*(int*)((nint)p + 120), (byte*)((nint)p + 992), 10) == 0)
         {
             *nErrSec = 6;
-            bxd((CProcessCore*)p);
+            CProcessCore_Disconnect((CProcessCore*)p);
             return 0;
         }
         return 1;
     }
 
-    internal unsafe static int byg(CRestoreManager* p)
+    internal unsafe static int CRestoreManager_Disconnect(CRestoreManager* p)
     {
         if (*(int*)((nint)p + 140) == 0)
             return 0;
-        if (bpe(*(int*)((nint)p + 120), (byte*)((nint)p + 992), 10) == 0)
+        if (CDevice_EndRestore(*(int*)((nint)p + 120), (byte*)((nint)p + 992), 10) == 0)
         {
-            bxd((CProcessCore*)p);
+            CProcessCore_Disconnect((CProcessCore*)p);
             return 0;
         }
-        return bxd((CProcessCore*)p);
+        return CProcessCore_Disconnect((CProcessCore*)p);
     }
 
     internal unsafe static int byh(CRestoreManager* p, int nID)
@@ -276,38 +276,38 @@ internal unsafe partial class Module1
         return (bpg(*(int*)((nint)p + 120), nID, (byte*)((nint)p + 992), 10) != 0) ? 1 : 0;
     }
 
-    internal unsafe static void byo(CProtectOffDlg* p, CDataExchange* pDX)
+    internal unsafe static void CProtectOffDlg_DoDataExchange(CProtectOffDlg* p, CDataExchange* pDX)
     {
         DDX_Control(pDX, 1036, (CWnd*)((nint)p + 164));
-        DDX_Text(pDX, 1036, (ATL.ah*)((nint)p + 280));
+        DDX_Text(pDX, 1036, (ATL.CStringW*)((nint)p + 280));
     }
 
-    internal unsafe static AFX_MSGMAP* byp(CProtectOffDlg* p) => byq();
+    internal unsafe static AFX_MSGMAP* CProtectOffDlg_GetMessageMap(CProtectOffDlg* p) => CProtectOffDlg_GetThisMessageMap();
 
-    internal unsafe static int byr(CProtectOffDlg* p)
+    internal unsafe static int CProtectOffDlg_OnInitDialog(CProtectOffDlg* p)
     {
-        cox((CDialog*)p);
+        CDialog_OnInitDialog((CDialog*)p);
         if (*(int*)((nint)p + 160) == 1)
-            cmw((CWnd*)p, 524288u, 0u, 0u);
+            CWnd_ModifyStyle((CWnd*)p, 524288u, 0u, 0u);
         return 1;
     }
 
-    internal unsafe static void byt(CProtectOffDlg* p)
+    internal unsafe static void CProtectOffDlg_OnCancel(CProtectOffDlg* p)
     {
         int num = *(int*)((nint)p + 160);
         if (num != 1 && (num != 0 || CBkupUtilApp_AfxMessageBox(2016u, 36u, uint.MaxValue) == 6))
-            cpw((CDialog*)p);
+            CDialog_OnCancel((CDialog*)p);
     }
 
-    internal unsafe static void byu(CProtectOffDlg* p, sbyte* pszPasswd)
+    internal unsafe static void CProtectOffDlg_SetPasswd(CProtectOffDlg* p, sbyte* pszPasswd)
     {
-        bmn((CAutoProtectInfo*)*(int*)((nint)p + 156), pszPasswd);
+        CAutoProtectInfo_SetNewPasswd((CAutoProtectInfo*)*(int*)((nint)p + 156), pszPasswd);
     }
 
-    internal unsafe static void byv(CProtectOffDlg* p)
+    internal unsafe static void CProtectOffDlg_OnOK(CProtectOffDlg* p)
     {
         bmi(*(int*)((nint)p + 156));
-        coy((CDialog*)p);
+        CDialog_OnOK((CDialog*)p);
     }
 
     internal unsafe static int byz(CReportFile* p)
@@ -316,7 +316,7 @@ internal unsafe partial class Module1
         return 1;
     }
 
-    internal unsafe static int bze(CReportFile* p, int nResult)
+    internal unsafe static int CReportFile_SetResult(CReportFile* p, int nResult)
     {
         if (*(int*)((nint)p + 32) == 0)
             return 0;
@@ -326,13 +326,13 @@ internal unsafe partial class Module1
 
     internal unsafe static int bzl(CReportFile* p) => *(int*)((nint)p + 32);
 
-    internal unsafe static AFX_MSGMAP* bzq(CRestoreView* p) => bzr();
+    internal unsafe static AFX_MSGMAP* CRestoreView_GetMessageMap(CRestoreView* p) => CRestoreView_GetThisMessageMap();
 
-    internal unsafe static void bzs(CRestoreView* p) => ccx(*(int*)((nint)p + 196));
+    internal unsafe static void CRestoreView_OnButtonBack(CRestoreView* p) => CRestoreWizard_Back(*(int*)((nint)p + 196));
 
-    internal unsafe static void bzt(CRestoreView* p) => ccw((CRestoreWizard*)*(int*)((nint)p + 196));
+    internal unsafe static void CRestoreView_OnButtonNext(CRestoreView* p) => CRestoreWizard_Next((CRestoreWizard*)*(int*)((nint)p + 196));
 
-    internal unsafe static void bzu(CRestoreView* p)
+    internal unsafe static void CRestoreView_OnButtonCancel(CRestoreView* p)
     {
         if (CBkupUtilApp_AfxMessageBox(2200u, 292u, uint.MaxValue) != 6)
             cdw((CRestoreWizard*)*(int*)((nint)p + 196));
@@ -340,13 +340,13 @@ internal unsafe partial class Module1
             ccv(*(int*)((nint)p + 196), 1, 0u);
     }
 
-    internal unsafe static void bzv(CRestoreView* p)
+    internal unsafe static void CRestoreView_OnButtonClose(CRestoreView* p)
     {
         cgu((CBaseView*)p);
         cdw((CRestoreWizard*)*(int*)((nint)p + 196));
     }
 
-    internal unsafe static int bzx(CRestoreView* p, CRestoreWizard* pRestoreWizard)
+    internal unsafe static int CRestoreView_SetRestoreWizard(CRestoreView* p, CRestoreWizard* pRestoreWizard)
     {
         if (pRestoreWizard == null)
             return 0;
@@ -354,9 +354,9 @@ internal unsafe partial class Module1
         return 1;
     }
 
-    internal unsafe static int bzy(CRestoreView* p, uint dwEventID, uint wParam, int lParam) => cgx((CBaseView*)p, dwEventID, wParam, lParam);
+    internal unsafe static int CRestoreView_OnWizardMessage(CRestoreView* p, uint dwEventID, uint wParam, int lParam) => CBaseView_OnWizardMessage((CBaseView*)p, dwEventID, wParam, lParam);
 
-    internal unsafe static void cac(CRestoreView1* p, CDataExchange* pDX)
+    internal unsafe static void CRestoreView1_DoDataExchange(CRestoreView1* p, CDataExchange* pDX)
     {
         DDX_Control(pDX, 1004, (CWnd*)((nint)p + 212));
         DDX_Control(pDX, 1006, (CWnd*)((nint)p + 328));
@@ -371,19 +371,19 @@ internal unsafe partial class Module1
         DDX_Control(pDX, 1058, (CWnd*)((nint)p + 1448));
     }
 
-    internal unsafe static void cad(CRestoreView1* p)
+    internal unsafe static void CRestoreView1_OnInitialUpdate(CRestoreView1* p)
     {
-        cgp((CBaseView*)p);
-        bix((CBoldText*)((nint)p + 680), 1);
-        bix((CBoldText*)((nint)p + 960), 1);
+        CBaseView_OnInitialUpdate((CBaseView*)p);
+        CBoldText_SetBold((CBoldText*)((nint)p + 680), 1);
+        CBoldText_SetBold((CBoldText*)((nint)p + 960), 1);
         cgy((CBaseView*)p, (CEdit*)((nint)p + 212));
         cgy((CBaseView*)p, (CEdit*)((nint)p + 328));
         cgy((CBaseView*)p, (CEdit*)((nint)p + 1332));
     }
 
-    internal unsafe static AFX_MSGMAP* cae(CRestoreView1* p) => caf();
+    internal unsafe static AFX_MSGMAP* CRestoreView1_GetMessageMap(CRestoreView1* p) => CRestoreView1_GetThisMessageMap();
 
-    internal unsafe static void cam(CRestoreView2* p, CDataExchange* pDX)
+    internal unsafe static void CRestoreView2_DoDataExchange(CRestoreView2* p, CDataExchange* pDX)
     {
         DDX_Control(pDX, 1003, (CWnd*)((nint)p + 348));
         DDX_Control(pDX, 1081, (CWnd*)((nint)p + 580));
@@ -393,31 +393,31 @@ internal unsafe partial class Module1
         DDX_Control(pDX, 1160, (CWnd*)((nint)p + 1096));
         DDX_Control(pDX, 1161, (CWnd*)((nint)p + 464));
         DDX_Control(pDX, 1063, (CWnd*)((nint)p + 232));
-        DDX_Text(pDX, 1004, (ATL.ah*)((nint)p + 1236));
-        DDV_MaxChars(pDX, (ATL.ah*)((nint)p + 1236), 64);
+        DDX_Text(pDX, 1004, (ATL.CStringW*)((nint)p + 1236));
+        DDV_MaxChars(pDX, (ATL.CStringW*)((nint)p + 1236), 64);
         DDX_Control(pDX, 1076, (CWnd*)((nint)p + 1240));
         DDX_Control(pDX, 1037, (CWnd*)((nint)p + 1356));
-        DDX_Text(pDX, 1037, (ATL.ah*)((nint)p + 1472));
-        DDV_MaxChars(pDX, (ATL.ah*)((nint)p + 1472), 64);
+        DDX_Text(pDX, 1037, (ATL.CStringW*)((nint)p + 1472));
+        DDV_MaxChars(pDX, (ATL.CStringW*)((nint)p + 1472), 64);
     }
 
-    internal unsafe static void can(CRestoreView2* p)
+    internal unsafe static void CRestoreView2_OnInitialUpdate(CRestoreView2* p)
     {
-        cgp((CBaseView*)p);
-        bix((CBoldText*)((nint)p + 816), 1);
-        bix((CBoldText*)((nint)p + 1096), 1);
+        CBaseView_OnInitialUpdate((CBaseView*)p);
+        CBoldText_SetBold((CBoldText*)((nint)p + 816), 1);
+        CBoldText_SetBold((CBoldText*)((nint)p + 1096), 1);
     }
 
-    internal unsafe static AFX_MSGMAP* cao(CRestoreView2* p) => cap();
+    internal unsafe static AFX_MSGMAP* CRestoreView2_GetMessageMap(CRestoreView2* p) => CRestoreView2_GetThisMessageMap();
 
-    internal unsafe static void cat(CRestoreView2* p)
+    internal unsafe static void CRestoreView2_OnRadioLocalPC(CRestoreView2* p)
     {
         bool flag = SendMessageW(*(int*)((nint)p + 264), 240u, 0u, 0) == 1;
-        cly((CWnd*)((nint)p + 1240), flag ? 1 : 0);
-        cly((CWnd*)((nint)p + 1356), flag ? 1 : 0);
+        CWnd_EnableWindow((CWnd*)((nint)p + 1240), flag ? 1 : 0);
+        CWnd_EnableWindow((CWnd*)((nint)p + 1356), flag ? 1 : 0);
     }
 
-    internal unsafe static void cax(CRestoreView3* p, CDataExchange* pDX)
+    internal unsafe static void CRestoreView3_DoDataExchange(CRestoreView3* p, CDataExchange* pDX)
     {
         DDX_Control(pDX, 1085, (CWnd*)((nint)p + 200));
         DDX_Control(pDX, 1006, (CWnd*)((nint)p + 316));
@@ -431,20 +431,20 @@ internal unsafe partial class Module1
         DDX_Control(pDX, 1003, (CWnd*)((nint)p + 1320));
     }
 
-    internal unsafe static void cay(CRestoreView3* p)
+    internal unsafe static void CRestoreView3_OnInitialUpdate(CRestoreView3* p)
     {
-        cgp((CBaseView*)p);
-        bix((CBoldText*)((nint)p + 668), 1);
-        bix((CBoldText*)((nint)p + 948), 1);
+        CBaseView_OnInitialUpdate((CBaseView*)p);
+        CBoldText_SetBold((CBoldText*)((nint)p + 668), 1);
+        CBoldText_SetBold((CBoldText*)((nint)p + 948), 1);
         cgy((CBaseView*)p, (CEdit*)((nint)p + 316));
         cgy((CBaseView*)p, (CEdit*)((nint)p + 1320));
     }
 
-    internal unsafe static AFX_MSGMAP* caz(CRestoreView3* p) => cba();
+    internal unsafe static AFX_MSGMAP* CRestoreView3_GetMessageMap(CRestoreView3* p) => CRestoreView3_GetThisMessageMap();
 
-    internal unsafe static void cbb(CRestoreView3* p) => ccw((CRestoreWizard*)*(int*)((nint)p + 196));
+    internal unsafe static void CRestoreView3_OnButtonNext(CRestoreView3* p) => CRestoreWizard_Next((CRestoreWizard*)*(int*)((nint)p + 196));
 
-    internal unsafe static void cbg(CRestoreView4* p, CDataExchange* pDX)
+    internal unsafe static void CRestoreView4_DoDataExchange(CRestoreView4* p, CDataExchange* pDX)
     {
         DDX_Control(pDX, 1085, (CWnd*)((nint)p + 212));
         DDX_Control(pDX, 1006, (CWnd*)((nint)p + 328));
@@ -462,30 +462,30 @@ internal unsafe partial class Module1
         DDX_Control(pDX, 1003, (CWnd*)((nint)p + 1912));
     }
 
-    internal unsafe static void cbh(CRestoreView4* p)
+    internal unsafe static void CRestoreView4_OnInitialUpdate(CRestoreView4* p)
     {
-        cgp((CBaseView*)p);
-        bix((CBoldText*)((nint)p + 680), 1);
-        bix((CBoldText*)((nint)p + 960), 1);
+        CBaseView_OnInitialUpdate((CBaseView*)p);
+        CBoldText_SetBold((CBoldText*)((nint)p + 680), 1);
+        CBoldText_SetBold((CBoldText*)((nint)p + 960), 1);
         cgy((CBaseView*)p, (CEdit*)((nint)p + 328));
         cgy((CBaseView*)p, (CEdit*)((nint)p + 1912));
     }
 
-    internal unsafe static AFX_MSGMAP* cbi(CRestoreView4* p) => cbj();
+    internal unsafe static AFX_MSGMAP* CRestoreView4_GetMessageMap(CRestoreView4* p) => CRestoreView4_GetThisMessageMap();
 
-    internal unsafe static void cbr(CRestoreView5* p)
+    internal unsafe static void CRestoreView5_OnInitialUpdate(CRestoreView5* p)
     {
-        cgp((CBaseView*)p);
+        CBaseView_OnInitialUpdate((CBaseView*)p);
         *(int*)((nint)p + 200) = (int)LoadIconW(0, 32516);
         *(int*)((nint)p + 204) = (int)LoadIconW(0, 32513);
-        bix((CBoldText*)((nint)p + 676), 1);
-        bix((CBoldText*)((nint)p + 956), 1);
+        CBoldText_SetBold((CBoldText*)((nint)p + 676), 1);
+        CBoldText_SetBold((CBoldText*)((nint)p + 956), 1);
         cgy((CBaseView*)p, (CEdit*)((nint)p + 208));
         cgy((CBaseView*)p, (CEdit*)((nint)p + 324));
         cgy((CBaseView*)p, (CEdit*)((nint)p + 1328));
     }
 
-    internal unsafe static void cbs(CRestoreView5* p, CDataExchange* pDX)
+    internal unsafe static void CRestoreView5_DoDataExchange(CRestoreView5* p, CDataExchange* pDX)
     {
         DDX_Control(pDX, 1006, (CWnd*)((nint)p + 208));
         DDX_Control(pDX, 1003, (CWnd*)((nint)p + 324));
@@ -500,85 +500,85 @@ internal unsafe partial class Module1
         DDX_Control(pDX, 1054, (CWnd*)((nint)p + 1444));
     }
 
-    internal unsafe static AFX_MSGMAP* cbt(CRestoreView5* p) => cbu();
+    internal unsafe static AFX_MSGMAP* CRestoreView5_GetMessageMap(CRestoreView5* p) => CRestoreView5_GetThisMessageMap();
 
-    internal unsafe static void cbv(CRestoreView5* p) => cda((CRestoreWizard*)*(int*)((nint)p + 196));
+    internal unsafe static void CRestoreView5_OnButtonCancel(CRestoreView5* p) => CRestoreWizard_OpenReportFile((CRestoreWizard*)*(int*)((nint)p + 196));
 
-    internal unsafe static void cbw(CRestoreView5* p)
+    internal unsafe static void CRestoreView5_OnButtonDone(CRestoreView5* p)
     {
-        ccu(*(int*)((nint)p + 196), 0);
+        CRestoreWizard_Quit(*(int*)((nint)p + 196), 0);
         PostMessageW(*(int*)((nint)AfxGetMainWnd() + 32), 16u, 0u, 0);
     }
 
-    internal unsafe static void cbx(CRestoreView5* p)
+    internal unsafe static void CRestoreView5_OnShowWindow(CRestoreView5* p)
     {
     }
 
-    internal unsafe static void ccc(CRstrPassDlg* p, CDataExchange* pDX)
+    internal unsafe static void CRstrPassDlg_DoDataExchange(CRstrPassDlg* p, CDataExchange* pDX)
     {
         DDX_Control(pDX, 1054, (CWnd*)((nint)p + 156));
         DDX_Control(pDX, 1036, (CWnd*)((nint)p + 272));
-        DDX_Text(pDX, 1036, (ATL.ah*)((nint)p + 388));
+        DDX_Text(pDX, 1036, (ATL.CStringW*)((nint)p + 388));
     }
 
-    internal unsafe static AFX_MSGMAP* ccd(CRstrPassDlg* p) => cce();
+    internal unsafe static AFX_MSGMAP* CRstrPassDlg_GetMessageMap(CRstrPassDlg* p) => CRstrPassDlg_GetThisMessageMap();
 
-    internal unsafe static int ccf(CRstrPassDlg* p)
+    internal unsafe static int CRstrPassDlg_OnInitDialog(CRstrPassDlg* p)
     {
-        cox((CDialog*)p);
+        CDialog_OnInitDialog((CDialog*)p);
         HICON__* hIcon = LoadIconW(0, 32516);
         *(int*)((nint)p + 152) = (int)hIcon;
         SendMessageW(*(int*)((nint)p + 188), 368u, (uint)hIcon, 0);
-        clz((CWnd*)((nint)p + 272));
+        CWnd_SetFocus((CWnd*)((nint)p + 272));
         return 0;
     }
 
-    internal unsafe static void ccg(CRstrPassDlg* p)
+    internal unsafe static void CRstrPassDlg_OnOK(CRstrPassDlg* p)
     {
-        cma((CWnd*)p, 1);
-        if (cll((ATL.ai*)((nint)p + 388)) <= 0)
+        CWnd_UpdateData((CWnd*)p, 1);
+        if (CSimpleStringT_GetLength((ATL.CSimpleStringT*)((nint)p + 388)) <= 0)
         {
             CBkupUtilApp_SetLastErrorCode(306u);
             CBkupUtilApp_AfxMessageBox(2213u, 64u, uint.MaxValue);
-            clz((CWnd*)((nint)p + 272));
+            CWnd_SetFocus((CWnd*)((nint)p + 272));
         }
         else
-            coy((CDialog*)p);
+            CDialog_OnOK((CDialog*)p);
     }
 
-    internal unsafe static int cch(CRstrPassDlg* p, tagHELPINFO* pHelpInfo)
+    internal unsafe static int CRstrPassDlg_OnHelpInfo(CRstrPassDlg* p, tagHELPINFO* pHelpInfo)
     {
-        cci(p);
+        CRstrPassDlg_OnHelp(p);
         return 1;
     }
 
-    internal unsafe static void cci(CRstrPassDlg* p) => azu(*(int*)((nint)AfxGetModuleState() + 4), 15u, 131246u);
+    internal unsafe static void CRstrPassDlg_OnHelp(CRstrPassDlg* p) => CBkupUtilApp_HtmlHelp(*(int*)((nint)AfxGetModuleState() + 4), 15u, 131246u);
 
-    internal unsafe static int ccj(CRstrPassDlg* p, ATL.ah* strPassword)
+    internal unsafe static int CRstrPassDlg_GetPassword(CRstrPassDlg* p, ATL.CStringW* strPassword)
     {
-        ckn(strPassword, (ATL.ah*)((nint)p + 388));
+        CStringW_op_assign(strPassword, (ATL.CStringW*)((nint)p + 388));
         return 1;
     }
 
-    internal unsafe static int ccw(CRestoreWizard* p)
+    internal unsafe static int CRestoreWizard_Next(CRestoreWizard* p)
     {
         int result;
-        switch ((int)chf(*(int*)((nint)p + 28)) - 59656)
+        switch ((int)CViewManager_GetCurrentViewID(*(int*)((nint)p + 28)) - 59656)
         {
             case 0:
-                result = ccq(p, 1);
+                result = CRestoreWizard_NextFromView1(p, 1);
                 break;
 
             case 1:
-                result = ccr(p, 1);
+                result = CRestoreWizard_NextFromView2(p, 1);
                 break;
 
             case 2:
-                result = ccs(p, 1);
+                result = CRestoreWizard_NextFromView3(p, 1);
                 break;
 
             case 3:
-                result = cct(p, 1);
+                result = CRestoreWizard_NextFromView4(p, 1);
                 break;
 
             default:
@@ -587,9 +587,9 @@ internal unsafe partial class Module1
         return (result != 0) ? 1 : 0;
     }
 
-    internal unsafe static int cda(CRestoreWizard* p)
+    internal unsafe static int CRestoreWizard_OpenReportFile(CRestoreWizard* p)
     {
-        HINSTANCE__* hInstance = ShellExecuteW(0, 0, ckk((ATL.ai*)((nint)p + 1051028)), 0, 0, 1);
+        HINSTANCE__* hInstance = ShellExecuteW(0, 0, CSimpleStringT_GetString((ATL.CSimpleStringT*)((nint)p + 1051028)), 0, 0, 1);
         if ((nint)hInstance > 32)
             return 1;
         if ((nint)hInstance == 27)
@@ -610,20 +610,20 @@ internal unsafe partial class Module1
         return 0;
     }
 
-    internal unsafe static int cdb(CRestoreWizard* p, CMfpInfoList* objMfpInfoList)
+    internal unsafe static int CRestoreWizard_GetMfpInfoList(CRestoreWizard* p, CMfpInfoList* objMfpInfoList)
     {
-        bng((CAppData*)*(int*)((nint)p + 16), objMfpInfoList);
+        CAppData_GetMfpList((CAppData*)*(int*)((nint)p + 16), objMfpInfoList);
         return 1;
     }
 
-    internal unsafe static int cdc(CRestoreWizard* p, int nTargetIndex)
+    internal unsafe static int CRestoreWizard_SetTarget(CRestoreWizard* p, int nTargetIndex)
     {
-        return (blp(*(int*)((nint)p + 20), nTargetIndex, (tagUTIL_MFPINFOEX*)((nint)p + 1050060)) != 0) ? 1 : 0;
+        return (CMfpInfoList_GetAt(*(int*)((nint)p + 20), nTargetIndex, (tagUTIL_MFPINFOEX*)((nint)p + 1050060)) != 0) ? 1 : 0;
     }
 
-    internal unsafe static int cdg(CRestoreWizard* p, ATL.ah* strPassword)
+    internal unsafe static int CRestoreWizard_GetPassword(CRestoreWizard* p, ATL.CStringW* strPassword)
     {
-        ckn(strPassword, (ATL.ah*)((nint)p + 1051016));
+        CStringW_op_assign(strPassword, (ATL.CStringW*)((nint)p + 1051016));
         return 1;
     }
 
@@ -631,42 +631,42 @@ internal unsafe partial class Module1
 
     internal unsafe static int cdj(CRestoreWizard* p) => *(int*)((nint)p + 1051024);
 
-    internal unsafe static int cdk(CRestoreWizard* p, ATL.ah* strPassConfirm)
+    internal unsafe static int CRestoreWizard_GetPassConfirm(CRestoreWizard* p, ATL.CStringW* strPassConfirm)
     {
-        ckn(strPassConfirm, (ATL.ah*)((nint)p + 1051020));
+        CStringW_op_assign(strPassConfirm, (ATL.CStringW*)((nint)p + 1051020));
         return 1;
     }
 
-    internal unsafe static int cdl(CRestoreWizard* p, uint* lcLocale) => boh((CAppData*)*(int*)((nint)p + 16), lcLocale);
+    internal unsafe static int CRestoreWizard_GetLocale(CRestoreWizard* p, uint* lcLocale) => CAppData_GetLocale((CAppData*)*(int*)((nint)p + 16), lcLocale);
 
-    internal unsafe static int cdm(CRestoreWizard* p, ATL.ah* strSaveDir)
+    internal unsafe static int CRestoreWizard_GetSaveDir(CRestoreWizard* p, ATL.CStringW* strSaveDir)
     {
-        ckn(strSaveDir, (ATL.ah*)((nint)p + 48));
+        CStringW_op_assign(strSaveDir, (ATL.CStringW*)((nint)p + 48));
         return 1;
     }
 
-    internal unsafe static int cdo(CRestoreWizard* p, ATL.ah* strBackupDir)
+    internal unsafe static int CRestoreWizard_GetBackupDir(CRestoreWizard* p, ATL.CStringW* strBackupDir)
     {
-        ckn(strBackupDir, (ATL.ah*)((nint)p + 52));
+        CStringW_op_assign(strBackupDir, (ATL.CStringW*)((nint)p + 52));
         return 1;
     }
 
-    internal unsafe static int cdp(CRestoreWizard* p, uint* dwSizeFinish) => bxl(*(int*)((nint)p + 24), dwSizeFinish);
+    internal unsafe static int CRestoreWizard_GetSizeFinish(CRestoreWizard* p, uint* dwSizeFinish) => CProcessCore_GetSizeFinish(*(int*)((nint)p + 24), dwSizeFinish);
 
-    internal unsafe static int cdq(CRestoreWizard* p, ATL.ah* strReportFile)
+    internal unsafe static int CRestoreWizard_GetReportFile(CRestoreWizard* p, ATL.CStringW* strReportFile)
     {
-        ckn(strReportFile, (ATL.ah*)((nint)p + 1051028));
+        CStringW_op_assign(strReportFile, (ATL.CStringW*)((nint)p + 1051028));
         return 1;
     }
 
-    internal unsafe static int cdr(CRestoreWizard* p, int bCanceled)
+    internal unsafe static int CRestoreWizard_SetCanceled(CRestoreWizard* p, int bCanceled)
     {
         if (bCanceled == 1)
             *(int*)((nint)p + 1051032) = 1;
         return 1;
     }
 
-    internal unsafe static int cds(CRestoreWizard* p, int* nResult)
+    internal unsafe static int CRestoreWizard_GetResult(CRestoreWizard* p, int* nResult)
     {
         *nResult = *(int*)((nint)p + 1051032);
         return 1;
@@ -685,9 +685,9 @@ internal unsafe partial class Module1
         return 0;
     }
 
-    internal unsafe static int cdy(CRestoreWizard* p, uint* dwBackupSize) => CBkupUtilApp_GetBackupImageSizeKB((CBkupUtilApp*)*(int*)((nint)AfxGetModuleState() + 4), (tagUTIL_BACKUPINFO*)((nint)p + 370), dwBackupSize);
+    internal unsafe static int CRestoreWizard_GetBackupSize(CRestoreWizard* p, uint* dwBackupSize) => CBkupUtilApp_GetBackupImageSizeKB((CBkupUtilApp*)*(int*)((nint)AfxGetModuleState() + 4), (tagUTIL_BACKUPINFO*)((nint)p + 370), dwBackupSize);
 
-    internal unsafe static int cdz(CRestoreWizard* p, uint* dwDataSize)
+    internal unsafe static int CRestoreWizard_GetDataSize(CRestoreWizard* p, uint* dwDataSize)
     {
         if (*(byte*)((nint)p + 379) == 128)
             *(int*)dwDataSize = *(int*)((nint)p + 485);
@@ -699,7 +699,7 @@ internal unsafe partial class Module1
     internal static int cec() => 1;
 
     [return: MarshalAs(UnmanagedType.U2)]
-    internal unsafe static char cek(char* pszPath)
+    internal unsafe static char GetLastChar(char* pszPath)
     {
         if (pszPath == null)
             return '\0';
@@ -715,16 +715,16 @@ internal unsafe partial class Module1
         return (num <= 0) ? '\0' : (char)*(ushort*)(num * 2 + (nint)pszPath - 2);
     }
 
-    internal unsafe static int cev(uint dwKiroByte, ATL.ah* strSpace, uint lcLocale, int nRounding) => cet(dwKiroByte * 1024L, strSpace, 1, lcLocale, nRounding);
+    internal unsafe static int FormatSizeKB(uint dwKiroByte, ATL.CStringW* strSpace, uint lcLocale, int nRounding) => FormatByteSize(dwKiroByte * 1024L, strSpace, 1, lcLocale, nRounding);
 
-    internal static void cey(uint nWaitTime)
+    internal static void Wait(uint nWaitTime)
     {
         uint start = GetTickCount();
         while (GetTickCount() - start < nWaitTime)
             ;
     }
 
-    internal unsafe static int cfj(char* lpszSrc)
+    internal unsafe static int IsAsciiString(char* lpszSrc)
     {
         if (lpszSrc == null)
             return 0;
@@ -743,15 +743,15 @@ internal unsafe partial class Module1
         return 1;
     }
 
-    internal static int cfq() => IsUserAnAdmin();
+    internal static int IsAdministrator() => IsUserAnAdmin();
 
-    internal unsafe static void cfy(fq* p, CArchive* A_0)
+    internal unsafe static void CArray_Serialize(fq* p, CArchive* ar)
     {
-        if ((*(int*)((nint)A_0 + 24) & 1) == 0)
-            cls(A_0, (uint)*(int*)((nint)p + 8));
+        if ((*(int*)((nint)ar + 24) & 1) == 0)
+            CArchive_WriteCount(ar, (uint)*(int*)((nint)p + 8));
         else
-            cgb(p, (int)clr(A_0), -1);
-        cgd(A_0, *(int*)((nint)p + 4), *(int*)((nint)p + 8));
+            CArray_SetSize(p, (int)CArchive_ReadCount(ar), -1);
+        SerializeElements(ar, *(int*)((nint)p + 4), *(int*)((nint)p + 8));
     }
 }
 }

@@ -40,11 +40,11 @@ public partial class ProcessManager
 		switch ((NotificationID)(int)xmlCommandParser.Arguments["NotificationID"])
 		{
 			case NotificationID.ForceExit:
-				ProcessManager.PostMessageW(this.m_hMainWnd, 4025U, IntPtr.Zero, IntPtr.Zero);
+				ProcessManager.PostMessageW(this.m_hMainWnd, Module1.WM_APP_CLOSE, IntPtr.Zero, IntPtr.Zero);
 				return 1;
 			case NotificationID.ConfirmQuit:
 				CBkupUtilApp* app = (CBkupUtilApp*)Module1.AfxGetApp();
-				return Module1.azg(app, 1024U, (uint)Module1.CBkupUtilApp_GetWizardEvent(app), 0) != 0 ? 1 : 0;
+				return Module1.CBkupUtilApp_OnWizardMessage(app, 1024U, (uint)Module1.CBkupUtilApp_GetWizardEvent(app), 0) != 0 ? 1 : 0;
 			default:
 				return 0;
 		}

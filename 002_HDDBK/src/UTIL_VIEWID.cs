@@ -20,9 +20,9 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
     static internal partial class Module1
     {
         // last error code
-        static internal uint ln;
+        static internal uint m_dwLastErrorCode;
 
         // modules state flag
-        static internal int lr;
+        static internal int m_nModulesStateFlag;
     }
 }

@@ -162,7 +162,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
         [Fact]
         public void WizardEventsFollowTheViewAndTheCloseQueryFollowsTheView()
         {
-            Assert.Equal(1, Module1.azg(app, 32u, (uint)UTIL_VIEWID.VIEWID_BACKUP1, 0));
+            Assert.Equal(1, Module1.CBkupUtilApp_OnWizardMessage(app, 32u, (uint)UTIL_VIEWID.VIEWID_BACKUP1, 0));
             Assert.Equal(131072, Module1.CBkupUtilApp_GetWizardEvent(app));
             Module1.CBkupUtilApp_SetWizardEvent(app, 32u, (uint)UTIL_VIEWID.VIEWID_BACKUP2, 0);
             Module1.CBkupUtilApp_SetWizardEvent(app, 16u, (uint)UTIL_VIEWID.VIEWID_MAIN, 0);
@@ -172,14 +172,14 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
 
             foreach (UTIL_VIEWID view in new[] { UTIL_VIEWID.VIEWID_MAIN, UTIL_VIEWID.VIEWID_BACKUP7 })
             {
-                Module1.che(ViewManager, view, 0);
+                Module1.CViewManager_ChangeView(ViewManager, view, 0);
                 Assert.Equal(1, Module1.CBkupUtilDoc_OnWizardMessage(Module1.m_pDocument, 1024u, 131072u, 0));
             }
-            Module1.che(ViewManager, UTIL_VIEWID.VIEWID_RESTORE5, 0);
+            Module1.CViewManager_ChangeView(ViewManager, UTIL_VIEWID.VIEWID_RESTORE5, 0);
             Assert.Equal(1, Module1.CBkupUtilDoc_OnWizardMessage(Module1.m_pDocument, 1024u, 262144u, 0));
             // Ending the document goes back to the main view.
             Module1.CBkupUtilDoc_OnWizardMessage(Module1.m_pDocument, 2u, 0u, 0);
-            Assert.Equal(UTIL_VIEWID.VIEWID_MAIN, Module1.chf(ViewManager));
+            Assert.Equal(UTIL_VIEWID.VIEWID_MAIN, Module1.CViewManager_GetCurrentViewID(ViewManager));
         }
 
         [Fact]
@@ -187,20 +187,20 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
         {
             byte* info = stackalloc byte[20];
             CAutoProtectInfo* p = (CAutoProtectInfo*)info;
-            Assert.Equal(0, Module1.bmk(p, 10));
+            Assert.Equal(0, Module1.CAutoProtectInfo_SetTimeout(p, 10));
             *(int*)(info + 8) = 1;
-            Assert.Equal(0, Module1.bmk(p, 7));
-            Assert.Equal(1, Module1.bmk(p, 1));
+            Assert.Equal(0, Module1.CAutoProtectInfo_SetTimeout(p, 7));
+            Assert.Equal(1, Module1.CAutoProtectInfo_SetTimeout(p, 1));
             Assert.Equal(0, *(int*)(info + 12));
-            Module1.bml(p);
-            Assert.Equal(0, Module1.bmm(p));
+            Module1.CAutoProtectInfo_StartTimer(p);
+            Assert.Equal(0, Module1.CAutoProtectInfo_IsTimedOut(p));
             *(int*)(info + 16) = (int)(Module1.GetTickCount() - 61000u);
-            Assert.Equal(1, Module1.bmm(p));
-            Assert.Equal(1, Module1.bmk(p, 300));
-            Assert.Equal(0, Module1.bmm(p));
+            Assert.Equal(1, Module1.CAutoProtectInfo_IsTimedOut(p));
+            Assert.Equal(1, Module1.CAutoProtectInfo_SetTimeout(p, 300));
+            Assert.Equal(0, Module1.CAutoProtectInfo_IsTimedOut(p));
             // A start after now means the tick count wrapped round.
             *(int*)(info + 16) = (int)(Module1.GetTickCount() + 1000u);
-            Assert.Equal(1, Module1.bmm(p));
+            Assert.Equal(1, Module1.CAutoProtectInfo_IsTimedOut(p));
             Assert.Equal(0, *(int*)(info + 16));
         }
 
@@ -209,12 +209,12 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
         {
             fixed (char* path = "C:\\dir\\", empty = "", kana = "abcデ")
             {
-                Assert.Equal('\\', Module1.cek(path));
-                Assert.Equal('\0', Module1.cek(empty));
-                Assert.Equal('\0', Module1.cek(null));
-                Assert.Equal(1, Module1.cfj(path));
-                Assert.Equal(0, Module1.cfj(kana));
-                Assert.Equal(0, Module1.cfj(null));
+                Assert.Equal('\\', Module1.GetLastChar(path));
+                Assert.Equal('\0', Module1.GetLastChar(empty));
+                Assert.Equal('\0', Module1.GetLastChar(null));
+                Assert.Equal(1, Module1.IsAsciiString(path));
+                Assert.Equal(0, Module1.IsAsciiString(kana));
+                Assert.Equal(0, Module1.IsAsciiString(null));
             }
         }
 
@@ -231,19 +231,19 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
             *(int*)(array + 8) = 2;
             MemoryStream stream = new MemoryStream();
             CArchive* ar = Module1.CArchive_new(stream, 0);
-            Module1.buj((ak*)array, ar);
+            Module1.CArray_Serialize((CArray_tagUTIL_BKUPFILEINFO*)array, ar);
             Module1.CArchive_delete(ar);
             Assert.Equal(2 + 160, stream.Length);
             Assert.Equal(new byte[] { 2, 0, 0, 1 }, new ArraySegment<byte>(stream.ToArray(), 0, 4));
 
             Marshal.Copy(new byte[160], 0, (IntPtr)data, 160);
             ar = Module1.CArchive_new(new MemoryStream(stream.ToArray()), 1);
-            Module1.buj((ak*)array, ar);
+            Module1.CArray_Serialize((CArray_tagUTIL_BKUPFILEINFO*)array, ar);
             Module1.CArchive_delete(ar);
             Assert.Equal(159, data[159]);
             // A short archive throws.
             ar = Module1.CArchive_new(new MemoryStream(stream.ToArray(), 0, 100), 1);
-            Assert.Throws<IOException>(() => Module1.buj((ak*)array, ar));
+            Assert.Throws<IOException>(() => Module1.CArray_Serialize((CArray_tagUTIL_BKUPFILEINFO*)array, ar));
         }
 
         [Fact]
@@ -267,7 +267,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
             Assert.Equal(0, viewer.Notify(NotificationID.ActivateWindow));
             Assert.Equal(0, viewer.Notify(NotificationID.ChangeAppContext));
             // A quit is confirmed when the document may close.
-            Module1.che(ViewManager, UTIL_VIEWID.VIEWID_MAIN, 0);
+            Module1.CViewManager_ChangeView(ViewManager, UTIL_VIEWID.VIEWID_MAIN, 0);
             Module1.CBkupUtilApp_SetWizardEvent(app, 32u, (uint)UTIL_VIEWID.VIEWID_BACKUP1, 0);
             Assert.Equal(1, viewer.Notify(NotificationID.ConfirmQuit));
         }

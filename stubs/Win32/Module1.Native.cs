@@ -2,30 +2,30 @@
 // wizards (CBkupUtilApp, the wizards, views, dialogs, CProcessCore, CMfpInfoList ...)
 // whose code is not in these files, under the names the code calls them by.
 // Each returns a success value and does nothing else; the constructors-in-place
-// return their argument, and cmn and ckd are new and delete.
+// return their argument, and operator__new_array and operator__delete_array are new and delete.
 namespace DRADEVIO.bt.psda.Plugin.HDDBK
 {
     static internal unsafe partial class Module1
     {
-        static internal unsafe void awg(void* p)
+        static internal unsafe void operator__delete(void* p)
         {
         }
 
-        static internal void awn()
+        static internal void ModuleCleanup()
         {
         }
 
-        static internal unsafe CBkupUtilDoc* axr(CBkupUtilDoc* p)
+        static internal unsafe CBkupUtilDoc* CBkupUtilDoc_ctor(CBkupUtilDoc* p)
         {
             return p;
         }
 
-        static internal unsafe AFX_MSGMAP* axw()
+        static internal unsafe AFX_MSGMAP* CBkupUtilDoc_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* ayw()
+        static internal unsafe AFX_MSGMAP* CBkupUtilApp_GetThisMessageMap()
         {
             return null;
         }
@@ -40,7 +40,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             return 1;
         }
 
-        static internal void azu(int p, uint A_1, uint A_2)
+        static internal void CBkupUtilApp_HtmlHelp(int p, uint nCmd, uint dwData)
         {
         }
 
@@ -69,60 +69,60 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe AFX_MSGMAP* bbd()
+        static internal unsafe AFX_MSGMAP* CBackupView_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* bbr()
+        static internal unsafe AFX_MSGMAP* CBackupView1_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* bcb()
+        static internal unsafe AFX_MSGMAP* CBackupView2_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* bcl()
+        static internal unsafe AFX_MSGMAP* CBackupView3_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* bcv()
+        static internal unsafe AFX_MSGMAP* CBackupView4_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* bdf()
+        static internal unsafe AFX_MSGMAP* CBackupView5_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* bdo()
+        static internal unsafe AFX_MSGMAP* CBackupView6_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* bdz()
+        static internal unsafe AFX_MSGMAP* CBackupView7_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe void bei(an* p, int nNewSize, int nGrowBy)
+        static internal unsafe void CArray_SetSize(an* p, int nNewSize, int nGrowBy)
         {
         }
 
-        static internal unsafe void bej(CArchive* ar, void* pElements, int nCount)
+        static internal unsafe void SerializeElements(CArchive* ar, void* pElements, int nCount)
         {
         }
 
-        static internal unsafe int beo(CBackupWizard* p, CDocument* A_1, CViewManager* A_2)
+        static internal unsafe int CBackupWizard_Initialize(CBackupWizard* p, CDocument* pDoc, CViewManager* pViewManager)
         {
             return 1;
         }
 
-        static internal unsafe void bep(CBackupWizard* p)
+        static internal unsafe void CBackupWizard_Terminate(CBackupWizard* p)
         {
         }
 
@@ -131,7 +131,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             return 1;
         }
 
-        static internal unsafe void bex(CBackupWizard* p, int A_1)
+        static internal unsafe void CBackupWizard_Quit(CBackupWizard* p, int bCanceled)
         {
         }
 
@@ -139,24 +139,24 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe void bez(CBackupWizard* p)
+        static internal unsafe void CBackupWizard_Next(CBackupWizard* p)
         {
         }
 
-        static internal unsafe void bfa(CBackupWizard* p)
+        static internal unsafe void CBackupWizard_Back(CBackupWizard* p)
         {
         }
 
-        static internal unsafe int bfc(CBackupWizard* p, uint A_1)
+        static internal unsafe int CBackupWizard_ConfirmQuit(CBackupWizard* p, uint nIDPrompt)
         {
             return 1;
         }
 
-        static internal unsafe void bfd(CBackupWizard* p)
+        static internal unsafe void CBackupWizard_OpenReportFile(CBackupWizard* p)
         {
         }
 
-        static internal void bfy(uint p, int A_1)
+        static internal void CBackupWizard_SetCanceled(uint p, int bCanceled)
         {
         }
 
@@ -168,11 +168,11 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe void bix(CBoldText* p, int A_1)
+        static internal unsafe void CBoldText_SetBold(CBoldText* p, int bBold)
         {
         }
 
-        static internal unsafe void bjq(CBaseDialog* p)
+        static internal unsafe void CBaseDialog_PumpMessages(CBaseDialog* p)
         {
         }
 
@@ -181,7 +181,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             return 1;
         }
 
-        static internal unsafe int blp(int p, int nIndex, tagUTIL_MFPINFOEX* pInfoEx)
+        static internal unsafe int CMfpInfoList_GetAt(int p, int nIndex, tagUTIL_MFPINFOEX* pInfoEx)
         {
             return 1;
         }
@@ -198,7 +198,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe void blu(CMfpInfoList* p, CMfpInfoList* A_1)
+        static internal unsafe void CMfpInfoList_Copy(CMfpInfoList* p, CMfpInfoList* pSrcList)
         {
         }
 
@@ -210,7 +210,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe int bmj(CAutoProtectInfo* p)
+        static internal unsafe int CAutoProtectInfo_IsEnabled(CAutoProtectInfo* p)
         {
             return 1;
         }
@@ -219,7 +219,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe void boo(aj* p, int nNewSize, int nGrowBy)
+        static internal unsafe void CArray_SetSize(CArray_tagUTIL_MFPINFOEX* p, int nNewSize, int nGrowBy)
         {
         }
 
@@ -237,22 +237,22 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             return 1;
         }
 
-        static internal unsafe int bpb(int p, byte* A_1, int A_2)
+        static internal unsafe int CDevice_BeginBackup(int p, byte* pBuf, int nBufSize)
         {
             return 1;
         }
 
-        static internal unsafe int bpc(int p, byte* A_1, int A_2)
+        static internal unsafe int CDevice_BeginRestore(int p, byte* pBuf, int nBufSize)
         {
             return 1;
         }
 
-        static internal unsafe int bpd(int p, byte* A_1, int A_2)
+        static internal unsafe int CDevice_EndBackup(int p, byte* pBuf, int nBufSize)
         {
             return 1;
         }
 
-        static internal unsafe int bpe(int p, byte* A_1, int A_2)
+        static internal unsafe int CDevice_EndRestore(int p, byte* pBuf, int nBufSize)
         {
             return 1;
         }
@@ -267,50 +267,50 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             return 1;
         }
 
-        static internal unsafe int bph(int p, an* aMediaInfo, int* nMediaNum)
+        static internal unsafe int CDevice_GetMediaInfo(int p, an* aMediaInfo, int* nMediaNum)
         {
             return 1;
         }
 
-        static internal unsafe int bpy(int p, tagUTIL_DEVICEINFO* deviceInfo)
+        static internal unsafe int CDevice_GetDeviceInfo(int p, tagUTIL_DEVICEINFO* deviceInfo)
         {
             return 1;
         }
 
-        static internal unsafe AFX_MSGMAP* brs()
+        static internal unsafe AFX_MSGMAP* CConnectProgressDlg_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* bse()
+        static internal unsafe AFX_MSGMAP* CMfpPassDlg_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* bsn()
+        static internal unsafe AFX_MSGMAP* CGetBoxInfoProgressDlg_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe int bsx(char* lpSec, char* lpEntry, char* A_2)
+        static internal unsafe int WriteProfileString(char* lpSec, char* lpEntry, char* A_2)
         {
             return 1;
         }
 
-        static internal unsafe void bul(al* p, int nNewSize, int nGrowBy)
+        static internal unsafe void CArray_SetSize(CArray_tagUTIL_PARTFILEINFO* p, int nNewSize, int nGrowBy)
         {
         }
 
-        static internal unsafe void buq(ak* p, int nNewSize, int nGrowBy)
+        static internal unsafe void CArray_SetSize(CArray_tagUTIL_BKUPFILEINFO* p, int nNewSize, int nGrowBy)
         {
         }
 
-        static internal unsafe CMainFrame* bvb(CMainFrame* p)
+        static internal unsafe CMainFrame* CMainFrame_ctor(CMainFrame* p)
         {
             return p;
         }
 
-        static internal unsafe AFX_MSGMAP* bvi()
+        static internal unsafe AFX_MSGMAP* CMainFrame_GetThisMessageMap()
         {
             return null;
         }
@@ -323,12 +323,12 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe CTopMenuView* bwg(CTopMenuView* p)
+        static internal unsafe CTopMenuView* CTopMenuView_ctor(CTopMenuView* p)
         {
             return p;
         }
 
-        static internal unsafe AFX_MSGMAP* bwm()
+        static internal unsafe AFX_MSGMAP* CTopMenuView_GetThisMessageMap()
         {
             return null;
         }
@@ -341,27 +341,27 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe AFX_MSGMAP* bwx()
+        static internal unsafe AFX_MSGMAP* CProcessCore_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe int bxc(CProcessCore* p, tagUTIL_MFPINFO* mi, char* pszPassword, int bSavePassword, int* nErrSec)
+        static internal unsafe int CProcessCore_Connect(CProcessCore* p, tagUTIL_MFPINFO* mi, char* pszPassword, int bSavePassword, int* nErrSec)
         {
             return 1;
         }
 
-        static internal unsafe int bxd(CProcessCore* p)
+        static internal unsafe int CProcessCore_Disconnect(CProcessCore* p)
         {
             return 1;
         }
 
-        static internal unsafe int bxl(int p, uint* dwSizeFinish)
+        static internal unsafe int CProcessCore_GetSizeFinish(int p, uint* dwSizeFinish)
         {
             return 1;
         }
 
-        static internal unsafe AFX_MSGMAP* byq()
+        static internal unsafe AFX_MSGMAP* CProtectOffDlg_GetThisMessageMap()
         {
             return null;
         }
@@ -371,47 +371,47 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             return 1;
         }
 
-        static internal unsafe AFX_MSGMAP* bzr()
+        static internal unsafe AFX_MSGMAP* CRestoreView_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* caf()
+        static internal unsafe AFX_MSGMAP* CRestoreView1_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* cap()
+        static internal unsafe AFX_MSGMAP* CRestoreView2_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* cba()
+        static internal unsafe AFX_MSGMAP* CRestoreView3_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* cbj()
+        static internal unsafe AFX_MSGMAP* CRestoreView4_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* cbu()
+        static internal unsafe AFX_MSGMAP* CRestoreView5_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe AFX_MSGMAP* cce()
+        static internal unsafe AFX_MSGMAP* CRstrPassDlg_GetThisMessageMap()
         {
             return null;
         }
 
-        static internal unsafe int ccn(CRestoreWizard* p, CDocument* A_1, CViewManager* A_2)
+        static internal unsafe int CRestoreWizard_Initialize(CRestoreWizard* p, CDocument* pDoc, CViewManager* pViewManager)
         {
             return 1;
         }
 
-        static internal unsafe void cco(CRestoreWizard* p)
+        static internal unsafe void CRestoreWizard_Terminate(CRestoreWizard* p)
         {
         }
 
@@ -420,31 +420,31 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             return 1;
         }
 
-        static internal unsafe int ccq(CRestoreWizard* p, int A_1)
+        static internal unsafe int CRestoreWizard_NextFromView1(CRestoreWizard* p, int A_1)
         {
             return 1;
         }
 
-        static internal unsafe int ccr(CRestoreWizard* p, int A_1)
+        static internal unsafe int CRestoreWizard_NextFromView2(CRestoreWizard* p, int A_1)
         {
             return 1;
         }
 
-        static internal unsafe int ccs(CRestoreWizard* p, int A_1)
+        static internal unsafe int CRestoreWizard_NextFromView3(CRestoreWizard* p, int A_1)
         {
             return 1;
         }
 
-        static internal unsafe int cct(CRestoreWizard* p, int A_1)
+        static internal unsafe int CRestoreWizard_NextFromView4(CRestoreWizard* p, int A_1)
         {
             return 1;
         }
 
-        static internal void ccu(int p, int A_1)
+        static internal void CRestoreWizard_Quit(int p, int bCanceled)
         {
         }
 
-        static internal unsafe void ccu(CRestoreWizard* p, int A_1)
+        static internal unsafe void CRestoreWizard_Quit(CRestoreWizard* p, int bCanceled)
         {
         }
 
@@ -456,25 +456,25 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal void ccx(int p)
+        static internal void CRestoreWizard_Back(int p)
         {
         }
 
-        static internal unsafe int ccz(CRestoreWizard* p, uint A_1)
-        {
-            return 1;
-        }
-
-        static internal unsafe int cet(long A_0, ATL.ah* strSpace, int A_2, uint lcLocale, int nRounding)
+        static internal unsafe int CRestoreWizard_ConfirmQuit(CRestoreWizard* p, uint nIDPrompt)
         {
             return 1;
         }
 
-        static internal unsafe void cgb(fq* p, int nNewSize, int nGrowBy)
+        static internal unsafe int FormatByteSize(long llBytes, ATL.CStringW* strSpace, int A_2, uint lcLocale, int nRounding)
+        {
+            return 1;
+        }
+
+        static internal unsafe void CArray_SetSize(fq* p, int nNewSize, int nGrowBy)
         {
         }
 
-        static internal unsafe void cgd(CArchive* ar, int pElements, int nCount)
+        static internal unsafe void SerializeElements(CArchive* ar, int pElements, int nCount)
         {
         }
 
@@ -483,7 +483,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             return null;
         }
 
-        static internal unsafe void cgp(CBaseView* p)
+        static internal unsafe void CBaseView_OnInitialUpdate(CBaseView* p)
         {
         }
 
@@ -491,7 +491,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe int cgx(CBaseView* p, uint dwEventID, uint wParam, int lParam)
+        static internal unsafe int CBaseView_OnWizardMessage(CBaseView* p, uint dwEventID, uint wParam, int lParam)
         {
             return 1;
         }
@@ -500,12 +500,12 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe int chg(CViewManager* p, uint dwEventID, uint wParam, int lParam)
+        static internal unsafe int CViewManager_OnChangeView(CViewManager* p, uint dwEventID, uint wParam, int lParam)
         {
             return 1;
         }
 
-        static internal unsafe int chh(CViewManager* p, uint dwEventID, uint wParam, int lParam)
+        static internal unsafe int CViewManager_OnWizardMessage(CViewManager* p, uint dwEventID, uint wParam, int lParam)
         {
             return 1;
         }
@@ -515,40 +515,40 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             return null;
         }
 
-        static internal unsafe int ckb(CDocument* p)
+        static internal unsafe int CDocument_OnNewDocument(CDocument* p)
         {
             return 1;
         }
 
         // delete, on a pointer kept in an int
-        static internal unsafe void ckd(int p)
+        static internal unsafe void operator__delete_array(int p)
         {
             @delete((void*)p);
         }
 
-        static internal unsafe CWnd* ckf(CFrameWnd* p)
+        static internal unsafe CWnd* CFrameWnd_GetActiveView(CFrameWnd* p)
         {
             return null;
         }
 
-        static internal unsafe void ckj(ATL.dv* p, sbyte* A_1)
+        static internal unsafe void CStringA_op_assign(ATL.CStringA* p, sbyte* pszSrc)
         {
         }
 
-        static internal unsafe char* ckk(ATL.ai* p)
+        static internal unsafe char* CSimpleStringT_GetString(ATL.CSimpleStringT* p)
         {
             return null;
         }
 
-        static internal unsafe void ckn(ATL.ah* p, ATL.ah* A_1)
+        static internal unsafe void CStringW_op_assign(ATL.CStringW* p, ATL.CStringW* strSrc)
         {
         }
 
-        static internal unsafe void ckn(ATL.ah* p, char* A_1)
+        static internal unsafe void CStringW_op_assign(ATL.CStringW* p, char* pszSrc)
         {
         }
 
-        static internal unsafe void ckv(CWnd* p, int A_1)
+        static internal unsafe void CWnd_ShowWindow(CWnd* p, int nCmdShow)
         {
         }
 
@@ -556,68 +556,68 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe int ckx(CWinThread* p, tagMSG* pMsg)
+        static internal unsafe int CWinThread_PreTranslateMessage(CWinThread* p, tagMSG* pMsg)
         {
             return 1;
         }
 
-        static internal unsafe int cll(ATL.ai* p)
+        static internal unsafe int CSimpleStringT_GetLength(ATL.CSimpleStringT* p)
         {
             return 1;
         }
 
-        static internal unsafe void cly(CWnd* p, int A_1)
+        static internal unsafe void CWnd_EnableWindow(CWnd* p, int bEnable)
         {
         }
 
-        static internal unsafe void clz(CWnd* p)
+        static internal unsafe void CWnd_SetFocus(CWnd* p)
         {
         }
 
-        static internal unsafe void cma(CWnd* p, int A_1)
+        static internal unsafe void CWnd_UpdateData(CWnd* p, int bSaveAndValidate)
         {
         }
 
-        static internal unsafe int cmb(CWnd* p)
+        static internal unsafe int CWnd_GetAccessibleChildCount(CWnd* p)
         {
             return 1;
         }
 
-        static internal unsafe int cmc(CWnd* p, tagVARIANT varChild, IDispatch** ppdispChild)
+        static internal unsafe int CWnd_GetAccessibleChild(CWnd* p, tagVARIANT varChild, IDispatch** ppdispChild)
         {
             return 0;
         }
 
-        static internal unsafe int cmd(CWnd* p, tagVARIANT varChild, char** pszName)
+        static internal unsafe int CWnd_GetAccessibleName(CWnd* p, tagVARIANT varChild, char** pszName)
         {
             return 0;
         }
 
-        static internal unsafe int cme(CWnd* p, tagVARIANT varChild, int* pxLeft, int* pyTop, int* pcxWidth, int* pcyHeight)
+        static internal unsafe int CWnd_AccessibleLocation(CWnd* p, tagVARIANT varChild, int* pxLeft, int* pyTop, int* pcxWidth, int* pcyHeight)
         {
             return 0;
         }
 
-        static internal unsafe int cmf(CWnd* p, int xLeft, int yTop, tagVARIANT* pvarChild)
+        static internal unsafe int CWnd_AccessibleHitTest(CWnd* p, int xLeft, int yTop, tagVARIANT* pvarChild)
         {
             return 0;
         }
 
-        static internal unsafe void cmg(CWnd* p)
+        static internal unsafe void CWnd_Default(CWnd* p)
         {
         }
 
         // new
-        static internal unsafe void* cmn(uint nSize)
+        static internal unsafe void* operator__new_array(uint nSize)
         {
             return @new(nSize);
         }
 
-        static internal unsafe void cmw(CWnd* p, uint A_1, uint A_2, uint A_3)
+        static internal unsafe void CWnd_ModifyStyle(CWnd* p, uint dwRemove, uint dwAdd, uint nFlags)
         {
         }
 
-        static internal unsafe CWnd* cmx(HWND__* A_0)
+        static internal unsafe CWnd* CWnd_FromHandle(HWND__* hWnd)
         {
             return null;
         }
@@ -626,16 +626,16 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe int cov(CWnd* p)
+        static internal unsafe int CWnd_DestroyWindow(CWnd* p)
         {
             return 1;
         }
 
-        static internal unsafe void cox(CDialog* p)
+        static internal unsafe void CDialog_OnInitDialog(CDialog* p)
         {
         }
 
-        static internal unsafe void coy(CDialog* p)
+        static internal unsafe void CDialog_OnOK(CDialog* p)
         {
         }
 
@@ -643,11 +643,11 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal void cpg(int A_0, uint message, uint wParam, int lParam, int A_4, int A_5)
+        static internal void CWnd_SendMessageToDescendants(int hWnd, uint message, uint wParam, int lParam, int bDeep, int bOnlyPerm)
         {
         }
 
-        static internal unsafe int cpk(CWnd* p, uint message, uint wParam, int lParam)
+        static internal unsafe int CWnd_WindowProc(CWnd* p, uint message, uint wParam, int lParam)
         {
             return 1;
         }
@@ -661,21 +661,21 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe int cpt(CFrameWnd* p)
+        static internal unsafe int CFrameWnd_OnQueryEndSession(CFrameWnd* p)
         {
             return 1;
         }
 
-        static internal unsafe void cpu(CFrameWnd* p, CWnd* A_1)
+        static internal unsafe void CFrameWnd_OnPaletteChanged(CFrameWnd* p, CWnd* pFocusWnd)
         {
         }
 
-        static internal unsafe int cpv(CFrameWnd* p)
+        static internal unsafe int CFrameWnd_OnQueryNewPalette(CFrameWnd* p)
         {
             return 1;
         }
 
-        static internal unsafe void cpw(CDialog* p)
+        static internal unsafe void CDialog_OnCancel(CDialog* p)
         {
         }
     }

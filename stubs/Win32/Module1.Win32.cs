@@ -4,7 +4,7 @@
 // memcpy_s, memmove_s, new/delete (zeroed memory below 2 GB), iswascii, ExitProcess,
 // the AfxThrow* functions, ___CxxCallUnwindDelDtor, the CArchive count and byte reads
 // and writes, AfxGetModuleState/AfxGetMainWnd, the view manager's current view, and
-// CFrameWnd::OnClose (cps), whose WM_QUIT ends the start's message loop.
+// CFrameWnd_OnClose, whose WM_QUIT ends the start's message loop.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -17,9 +17,9 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         // Globals the code reads
         static internal int aez;
 
-        static internal CConnectProgressDlg* ahi;
+        static internal CConnectProgressDlg* m_pConnectProgressDlg;
 
-        static internal CProcessCore* aji;
+        static internal CProcessCore* m_pProcessCore;
 
         // AfxGetModuleState's block: +4 holds the app pointer (the start writes it)
         static internal void* afxModuleState;
@@ -209,7 +209,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         static extern void PostQuitMessage(int nExitCode);
 
         // CFrameWnd::OnClose: the main frame's window goes, which ends the message loop
-        static internal unsafe void cps(CFrameWnd* p)
+        static internal unsafe void CFrameWnd_OnClose(CFrameWnd* p)
         {
             PostQuitMessage(0);
         }
@@ -249,7 +249,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe void DDX_Text(CDataExchange* pDX, int nIDC, ATL.ah* value)
+        static internal unsafe void DDX_Text(CDataExchange* pDX, int nIDC, ATL.CStringW* value)
         {
         }
 
@@ -257,7 +257,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
         }
 
-        static internal unsafe void DDV_MaxChars(CDataExchange* pDX, ATL.ah* value, int nChars)
+        static internal unsafe void DDV_MaxChars(CDataExchange* pDX, ATL.CStringW* value, int nChars)
         {
         }
 
@@ -278,21 +278,21 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         }
 
         // WriteCount
-        static internal unsafe void cls(CArchive* ar, uint dwCount)
+        static internal unsafe void CArchive_WriteCount(CArchive* ar, uint dwCount)
         {
             ushort wCount = dwCount < 65535u ? (ushort)dwCount : (ushort)65535;
-            clq(ar, &wCount, 2u);
+            CArchive_Write(ar, &wCount, 2u);
             if (wCount == 65535)
             {
-                clq(ar, &dwCount, 4u);
+                CArchive_Write(ar, &dwCount, 4u);
             }
         }
 
         // ReadCount
-        static internal unsafe uint clr(CArchive* ar)
+        static internal unsafe uint CArchive_ReadCount(CArchive* ar)
         {
             ushort wCount;
-            if (clp(ar, &wCount, 2u) != 2u)
+            if (CArchive_Read(ar, &wCount, 2u) != 2u)
             {
                 AfxThrowArchiveException(3, 0);
             }
@@ -301,7 +301,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
                 return wCount;
             }
             uint dwCount;
-            if (clp(ar, &dwCount, 4u) != 4u)
+            if (CArchive_Read(ar, &dwCount, 4u) != 4u)
             {
                 AfxThrowArchiveException(3, 0);
             }
@@ -309,7 +309,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         }
 
         // Write
-        static internal unsafe void clq(CArchive* ar, void* lpBuf, uint nMax)
+        static internal unsafe void CArchive_Write(CArchive* ar, void* lpBuf, uint nMax)
         {
             byte[] buffer = new byte[nMax];
             Marshal.Copy((IntPtr)lpBuf, buffer, 0, (int)nMax);
@@ -317,7 +317,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         }
 
         // Read
-        static internal unsafe uint clp(CArchive* ar, void* lpBuf, uint nMax)
+        static internal unsafe uint CArchive_Read(CArchive* ar, void* lpBuf, uint nMax)
         {
             Stream stream = archiveStreams[(IntPtr)ar];
             byte[] buffer = new byte[nMax];
@@ -337,24 +337,24 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         // The view manager's current view (an int at +0)
 
-        static internal unsafe void chc(CViewManager* p, CWnd* pView, UTIL_VIEWID viewId)
+        static internal unsafe void CViewManager_Initialize(CViewManager* p, CWnd* pView, UTIL_VIEWID viewId)
         {
             *(int*)p = (int)viewId;
         }
 
-        static internal unsafe void che(CViewManager* p, UTIL_VIEWID viewId, int lParam)
+        static internal unsafe void CViewManager_ChangeView(CViewManager* p, UTIL_VIEWID viewId, int lParam)
         {
             *(int*)p = (int)viewId;
         }
 
-        static internal unsafe UTIL_VIEWID chf(CViewManager* p)
+        static internal unsafe UTIL_VIEWID CViewManager_GetCurrentViewID(CViewManager* p)
         {
             return (UTIL_VIEWID)(*(int*)p);
         }
 
-        static internal unsafe UTIL_VIEWID chf(int p)
+        static internal unsafe UTIL_VIEWID CViewManager_GetCurrentViewID(int p)
         {
-            return chf((CViewManager*)p);
+            return CViewManager_GetCurrentViewID((CViewManager*)p);
         }
 
         // The MTcp_* device library

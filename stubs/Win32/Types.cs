@@ -5,11 +5,11 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 {
     internal struct AFX_MSGMAP { }
 
-    internal struct aj { }
+    internal struct CArray_tagUTIL_MFPINFOEX { }
 
-    internal struct ak { }
+    internal struct CArray_tagUTIL_BKUPFILEINFO { }
 
-    internal struct al { }
+    internal struct CArray_tagUTIL_PARTFILEINFO { }
 
     internal struct an { }
 
@@ -123,7 +123,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
     internal struct CWnd { }
 
-    internal struct dw { }
+    internal struct gcroot { }
 
     internal struct fq { }
 
@@ -162,10 +162,10 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
     internal static class ATL
     {
-        internal struct ah { }
+        internal struct CStringW { }
 
-        internal struct ai { }
+        internal struct CSimpleStringT { }
 
-        internal struct dv { }
+        internal struct CStringA { }
     }
 }

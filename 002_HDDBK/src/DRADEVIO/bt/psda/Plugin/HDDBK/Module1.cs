@@ -41,7 +41,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         static internal unsafe void RegisterModuleCleanup()
         {
-            _atexit_m((delegate*<void>)(&awn));
+            _atexit_m((delegate*<void>)(&ModuleCleanup));
         }
 
         static internal unsafe void* CDocument_CDocumentAdapter_Instance(CDocument.CDocumentAdapter* p)
@@ -99,7 +99,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             CBkupUtilDoc* doc;
             try
             {
-                doc = p != null ? axr(p) : null;
+                doc = p != null ? CBkupUtilDoc_ctor(p) : null;
                 constructed = true;
             }
             finally
@@ -120,13 +120,13 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         static internal unsafe int CBkupUtilDoc_OnNewDocument(
             CBkupUtilDoc* p)
         {
-            return ckb((CDocument*)p) != 0 ? 1 : 0;
+            return CDocument_OnNewDocument((CDocument*)p) != 0 ? 1 : 0;
         }
 
         static internal unsafe AFX_MSGMAP* CBkupUtilDoc_GetMessageMap(
             CBkupUtilDoc* p)
         {
-            return axw();
+            return CBkupUtilDoc_GetThisMessageMap();
         }
 
         static internal unsafe int CBkupUtilDoc_OnWizardMessage(
@@ -176,39 +176,39 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
                     }
                     break;
                 case 32u:
-                    return chg(viewManager, 32u, wParam, lParam);
+                    return CViewManager_OnChangeView(viewManager, 32u, wParam, lParam);
                 case 1024u:
                     if (wParam == 131072u)
                     {
-                        UTIL_VIEWID viewId = chf(viewManager);
+                        UTIL_VIEWID viewId = CViewManager_GetCurrentViewID(viewManager);
                         if (viewId == UTIL_VIEWID.VIEWID_MAIN || viewId == UTIL_VIEWID.VIEWID_BACKUP7)
                         {
                             return 1;
                         }
-                        if (bfc(backupWizard, 2101u) == 1)
+                        if (CBackupWizard_ConfirmQuit(backupWizard, 2101u) == 1)
                         {
-                            bex(backupWizard, 1);
+                            CBackupWizard_Quit(backupWizard, 1);
                             return 1;
                         }
                         return 0;
                     }
                     if (wParam == 262144u)
                     {
-                        UTIL_VIEWID viewId = chf(viewManager);
+                        UTIL_VIEWID viewId = CViewManager_GetCurrentViewID(viewManager);
                         if (viewId == UTIL_VIEWID.VIEWID_MAIN || viewId == UTIL_VIEWID.VIEWID_RESTORE5)
                         {
                             return 1;
                         }
-                        if (ccz(restoreWizard, 2201u) == 1)
+                        if (CRestoreWizard_ConfirmQuit(restoreWizard, 2201u) == 1)
                         {
-                            ccu(restoreWizard, 1);
+                            CRestoreWizard_Quit(restoreWizard, 1);
                             return 1;
                         }
                         return 0;
                     }
                     break;
             }
-            return chh(viewManager, dwEventID, wParam, lParam);
+            return CViewManager_OnWizardMessage(viewManager, dwEventID, wParam, lParam);
         }
 
         static internal unsafe int CBkupUtilDoc_Initialize(
@@ -216,24 +216,24 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
             CMainFrame* mainFrame = (CMainFrame*)AfxGetMainWnd();
             CViewManager* viewManager = (CViewManager*)((byte*)p + 216);
-            chc(viewManager, ckf((CFrameWnd*)mainFrame), UTIL_VIEWID.VIEWID_MAIN);
-            if (beo((CBackupWizard*)((byte*)p + 244), (CDocument*)p, viewManager) == 0)
+            CViewManager_Initialize(viewManager, CFrameWnd_GetActiveView((CFrameWnd*)mainFrame), UTIL_VIEWID.VIEWID_MAIN);
+            if (CBackupWizard_Initialize((CBackupWizard*)((byte*)p + 244), (CDocument*)p, viewManager) == 0)
             {
                 return 0;
             }
-            return ccn((CRestoreWizard*)((byte*)p + 1050316), (CDocument*)p, viewManager) != 0 ? 1 : 0;
+            return CRestoreWizard_Initialize((CRestoreWizard*)((byte*)p + 1050316), (CDocument*)p, viewManager) != 0 ? 1 : 0;
         }
 
         static internal unsafe int CBkupUtilDoc_Terminate(
             CBkupUtilDoc* p)
         {
             CViewManager* viewManager = (CViewManager*)((byte*)p + 216);
-            if (chf(viewManager) != UTIL_VIEWID.VIEWID_MAIN)
+            if (CViewManager_GetCurrentViewID(viewManager) != UTIL_VIEWID.VIEWID_MAIN)
             {
-                che(viewManager, UTIL_VIEWID.VIEWID_MAIN, 0);
+                CViewManager_ChangeView(viewManager, UTIL_VIEWID.VIEWID_MAIN, 0);
             }
-            bep((CBackupWizard*)((byte*)p + 244));
-            cco((CRestoreWizard*)((byte*)p + 1050316));
+            CBackupWizard_Terminate((CBackupWizard*)((byte*)p + 244));
+            CRestoreWizard_Terminate((CRestoreWizard*)((byte*)p + 1050316));
             return 1;
         }
 
@@ -292,7 +292,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         static internal unsafe int CBkupUtilApp_PreTranslateMessage(CBkupUtilApp* p, tagMSG* pMsg)
         {
-            int result = ckx((CWinThread*)p, pMsg);
+            int result = CWinThread_PreTranslateMessage((CWinThread*)p, pMsg);
             uint message = *(uint*)((byte*)pMsg + 4);
             switch (message)
             {
@@ -302,7 +302,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
                 case 515u:
                 case 516u:
                 case 518u:
-                    azg(p, 128u, message, 0);
+                    CBkupUtilApp_OnWizardMessage(p, 128u, message, 0);
                     break;
             }
             return result;
@@ -310,7 +310,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         static internal unsafe AFX_MSGMAP* CBkupUtilApp_GetMessageMap(CBkupUtilApp* p)
         {
-            return ayw();
+            return CBkupUtilApp_GetThisMessageMap();
         }
 
         static internal unsafe int CBkupUtilApp_GetAppData(CBkupUtilApp* p, CAppData** ppAppData)
@@ -421,19 +421,19 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         static internal unsafe int CBkupUtilApp_GetLastErrorCode(uint* dwCode)
         {
-            *dwCode = ln;
+            *dwCode = m_dwLastErrorCode;
             return 1;
         }
 
         static internal int CBkupUtilApp_SetLastErrorCode(uint dwCode)
         {
-            ln = dwCode;
+            m_dwLastErrorCode = dwCode;
             return 1;
         }
 
         static internal unsafe int CBkupUtilApp_SetLastErrorCode(uint dwBaseCode, uint dwLibBaseCode, uint dwLibErrCode, int* pErrType)
         {
-            ln = dwBaseCode - dwLibBaseCode + dwLibErrCode;
+            m_dwLastErrorCode = dwBaseCode - dwLibBaseCode + dwLibErrCode;
             if (pErrType != null)
             {
                 if (dwLibErrCode == 0u)
@@ -463,7 +463,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             {
                 code = dwBaseCode + dwFileErrCode;
             }
-            ln = code;
+            m_dwLastErrorCode = code;
             return 1;
         }
 
@@ -509,7 +509,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         static internal int CBkupUtilApp_GetModulesStateFlag()
         {
-            return lr;
+            return m_nModulesStateFlag;
         }
 
         static internal unsafe int CBkupUtilApp_GetClosed(
@@ -533,7 +533,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             CBkupUtilApp* p,
             V4Action v4Action)
         {
-            dw_op_member_access((dw*)((byte*)p + 2102764)).CallOnExit(v4Action);
+            gcroot_op_member_access((gcroot*)((byte*)p + 2102764)).CallOnExit(v4Action);
             return 1;
         }
 
@@ -563,7 +563,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         [SecuritySafeCritical]
         [DebuggerStepThrough]
-        static internal unsafe dw* dw_ctor(dw* p)
+        static internal unsafe gcroot* gcroot_ctor(gcroot* p)
         {
             IntPtr handle = (IntPtr)GCHandle.Alloc(null);
             *(IntPtr*)p = handle;
@@ -572,7 +572,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         [SecurityCritical]
         [DebuggerStepThrough]
-        static internal unsafe void dw_dtor(dw* p)
+        static internal unsafe void gcroot_dtor(gcroot* p)
         {
             GCHandle handle = (GCHandle)(*(IntPtr*)p);
             handle.Free();
@@ -581,7 +581,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         [DebuggerStepThrough]
         [SecurityCritical]
-        static internal unsafe dw* dw_op_assign(dw* p, ProcessManager obj)
+        static internal unsafe gcroot* gcroot_op_assign(gcroot* p, ProcessManager obj)
         {
             GCHandle handle = (GCHandle)(*(IntPtr*)p);
             handle.Target = obj;
@@ -589,14 +589,14 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         }
 
         [SecuritySafeCritical]
-        static internal unsafe ProcessManager dw_op_cast_ProcessManager(dw* p)
+        static internal unsafe ProcessManager gcroot_op_cast_ProcessManager(gcroot* p)
         {
             GCHandle handle = (GCHandle)(*(IntPtr*)p);
             return (ProcessManager)handle.Target;
         }
 
         [SecuritySafeCritical]
-        static internal unsafe ProcessManager dw_op_member_access(dw* p)
+        static internal unsafe ProcessManager gcroot_op_member_access(gcroot* p)
         {
             GCHandle handle = (GCHandle)(*(IntPtr*)p);
             return (ProcessManager)handle.Target;
@@ -608,7 +608,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         static internal unsafe void CBaseView_OnKeyDown(CWnd* p, uint nChar, uint nRepCnt, uint nFlags)
         {
-            cmg(p);
+            CWnd_Default(p);
         }
 
         static internal unsafe void CBaseView_DoDataExchange(CWnd* p, CDataExchange* pDX)
@@ -627,43 +627,43 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         static internal unsafe int CFormView_get_accChild(CFormView* p, tagVARIANT varChild, IDispatch** ppdispChild)
         {
-            return cmc((CWnd*)p, varChild, ppdispChild);
+            return CWnd_GetAccessibleChild((CWnd*)p, varChild, ppdispChild);
         }
 
         static internal unsafe int CFormView_get_accChildCount(CFormView* p, int* pcountChildren)
         {
-            *pcountChildren = cmb((CWnd*)p);
+            *pcountChildren = CWnd_GetAccessibleChildCount((CWnd*)p);
             return 0;
         }
 
         static internal unsafe int CFormView_get_accName(CFormView* p, tagVARIANT varChild, char** pszName)
         {
-            return cmd((CWnd*)p, varChild, pszName);
+            return CWnd_GetAccessibleName((CWnd*)p, varChild, pszName);
         }
 
         static internal unsafe int CFormView_accLocation(CFormView* p, int* pxLeft, int* pyTop, int* pcxWidth, int* pcyHeight, tagVARIANT varChild)
         {
-            return cme((CWnd*)p, varChild, pxLeft, pyTop, pcxWidth, pcyHeight);
+            return CWnd_AccessibleLocation((CWnd*)p, varChild, pxLeft, pyTop, pcxWidth, pcyHeight);
         }
 
         static internal unsafe int CFormView_accHitTest(CFormView* p, int xLeft, int yTop, tagVARIANT* pvarChild)
         {
-            return cmf((CWnd*)p, xLeft, yTop, pvarChild);
+            return CWnd_AccessibleHitTest((CWnd*)p, xLeft, yTop, pvarChild);
         }
 
         static internal unsafe AFX_MSGMAP* CBackupView_GetMessageMap(CBackupView* p)
         {
-            return bbd();
+            return CBackupView_GetThisMessageMap();
         }
 
         static internal unsafe void CBackupView_OnButtonBack(CBackupView* p)
         {
-            bfa(*(CBackupWizard**)((byte*)p + 196));
+            CBackupWizard_Back(*(CBackupWizard**)((byte*)p + 196));
         }
 
         static internal unsafe void CBackupView_OnButtonNext(CBackupView* p)
         {
-            bez(*(CBackupWizard**)((byte*)p + 196));
+            CBackupWizard_Next(*(CBackupWizard**)((byte*)p + 196));
         }
 
         static internal unsafe void CBackupView_OnButtonCancel(CBackupView* p)
@@ -697,7 +697,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         static internal unsafe int CBackupView_OnWizardMessage(CBackupView* p, uint dwEventID, uint wParam, int lParam)
         {
-            return cgx((CBaseView*)p, dwEventID, wParam, lParam);
+            return CBaseView_OnWizardMessage((CBaseView*)p, dwEventID, wParam, lParam);
         }
 
         static internal unsafe void CBackupView1_DoDataExchange(CBackupView1* p, CDataExchange* pDX)
@@ -710,24 +710,24 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             DDX_Control(pDX, 1160, (CWnd*)((byte*)p + 980));
             DDX_Control(pDX, 1036, (CWnd*)((byte*)p + 1120));
             DDX_Control(pDX, 1161, (CWnd*)((byte*)p + 348));
-            DDX_Text(pDX, 1036, (ATL.ah*)((byte*)p + 1236));
-            DDV_MaxChars(pDX, (ATL.ah*)((byte*)p + 1236), 64);
+            DDX_Text(pDX, 1036, (ATL.CStringW*)((byte*)p + 1236));
+            DDV_MaxChars(pDX, (ATL.CStringW*)((byte*)p + 1236), 64);
             DDX_Control(pDX, 1076, (CWnd*)((byte*)p + 1240));
             DDX_Control(pDX, 1037, (CWnd*)((byte*)p + 1356));
-            DDX_Text(pDX, 1037, (ATL.ah*)((byte*)p + 1472));
-            DDV_MaxChars(pDX, (ATL.ah*)((byte*)p + 1472), 64);
+            DDX_Text(pDX, 1037, (ATL.CStringW*)((byte*)p + 1472));
+            DDV_MaxChars(pDX, (ATL.CStringW*)((byte*)p + 1472), 64);
         }
 
         static internal unsafe void CBackupView1_OnInitialUpdate(CBackupView1* p)
         {
-            cgp((CBaseView*)p);
-            bix((CBoldText*)((byte*)p + 840), 1);
-            bix((CBoldText*)((byte*)p + 980), 1);
+            CBaseView_OnInitialUpdate((CBaseView*)p);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 840), 1);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 980), 1);
         }
 
         static internal unsafe AFX_MSGMAP* CBackupView1_GetMessageMap(CBackupView1* p)
         {
-            return bbr();
+            return CBackupView1_GetThisMessageMap();
         }
 
         static internal unsafe void CBackupView1_OnRadioLocalPC(CBackupView1* p)
@@ -735,22 +735,22 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             // BM_GETCHECK
             if (SendMessageW(*(HWND__**)((byte*)p + 496), 240u, 0u, 0) == 1)
             {
-                cly((CWnd*)((byte*)p + 1240), 1);
-                cly((CWnd*)((byte*)p + 1356), 1);
+                CWnd_EnableWindow((CWnd*)((byte*)p + 1240), 1);
+                CWnd_EnableWindow((CWnd*)((byte*)p + 1356), 1);
             }
             else
             {
-                cly((CWnd*)((byte*)p + 1240), 0);
-                cly((CWnd*)((byte*)p + 1356), 0);
+                CWnd_EnableWindow((CWnd*)((byte*)p + 1240), 0);
+                CWnd_EnableWindow((CWnd*)((byte*)p + 1356), 0);
             }
         }
 
         static internal unsafe void CBackupView2_OnInitialUpdate(CBackupView2* p)
         {
-            cgp((CBaseView*)p);
+            CBaseView_OnInitialUpdate((CBaseView*)p);
             bhz((CMediaListCtrl*)((byte*)p + 876));
-            bix((CBoldText*)((byte*)p + 596), 1);
-            bix((CBoldText*)((byte*)p + 736), 1);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 596), 1);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 736), 1);
             // BM_SETCHECK
             SendMessageW(*(HWND__**)((byte*)p + 1268), 241u, 1u, 0);
         }
@@ -769,7 +769,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         static internal unsafe AFX_MSGMAP* CBackupView2_GetMessageMap(CBackupView2* p)
         {
-            return bcb();
+            return CBackupView2_GetThisMessageMap();
         }
 
         static internal unsafe void CBackupView2_OnRadioThisDevice(CBackupView2* p)
@@ -777,11 +777,11 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             // BM_GETCHECK
             if (SendMessageW(*(HWND__**)((byte*)p + 1152), 240u, 0u, 0) == 1)
             {
-                cly((CWnd*)((byte*)p + 876), 0);
+                CWnd_EnableWindow((CWnd*)((byte*)p + 876), 0);
             }
             else
             {
-                cly((CWnd*)((byte*)p + 876), 1);
+                CWnd_EnableWindow((CWnd*)((byte*)p + 876), 1);
             }
         }
 
@@ -794,21 +794,21 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             DDX_Control(pDX, 1071, (CWnd*)((byte*)p + 692));
             DDX_Control(pDX, 1160, (CWnd*)((byte*)p + 832));
             DDX_Control(pDX, 1003, (CWnd*)((byte*)p + 972));
-            DDX_Text(pDX, 1003, (ATL.ah*)((byte*)p + 1088));
-            DDX_Text(pDX, 1004, (ATL.ah*)((byte*)p + 1092));
+            DDX_Text(pDX, 1003, (ATL.CStringW*)((byte*)p + 1088));
+            DDX_Text(pDX, 1004, (ATL.CStringW*)((byte*)p + 1092));
             DDX_Control(pDX, 1166, (CWnd*)((byte*)p + 1096));
         }
 
         static internal unsafe void CBackupView3_OnInitialUpdate(CBackupView3* p)
         {
-            cgp((CBaseView*)p);
-            bix((CBoldText*)((byte*)p + 552), 1);
-            bix((CBoldText*)((byte*)p + 832), 1);
+            CBaseView_OnInitialUpdate((CBaseView*)p);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 552), 1);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 832), 1);
         }
 
         static internal unsafe AFX_MSGMAP* CBackupView3_GetMessageMap(CBackupView3* p)
         {
-            return bcl();
+            return CBackupView3_GetThisMessageMap();
         }
 
         static internal unsafe void CBackupView4_DoDataExchange(CBackupView4* p, CDataExchange* pDX)
@@ -824,20 +824,20 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
             DDX_Control(pDX, 1069, (CWnd*)((byte*)p + 1132));
             DDX_Control(pDX, 1071, (CWnd*)((byte*)p + 1272));
             DDX_Control(pDX, 1160, (CWnd*)((byte*)p + 1412));
-            DDX_Text(pDX, 1065, (ATL.ah*)((byte*)p + 1552));
-            DDX_Text(pDX, 1036, (ATL.ah*)((byte*)p + 1556));
+            DDX_Text(pDX, 1065, (ATL.CStringW*)((byte*)p + 1552));
+            DDX_Text(pDX, 1036, (ATL.CStringW*)((byte*)p + 1556));
         }
 
         static internal unsafe void CBackupView4_OnInitialUpdate(CBackupView4* p)
         {
-            cgp((CBaseView*)p);
-            bix((CBoldText*)((byte*)p + 1132), 1);
-            bix((CBoldText*)((byte*)p + 1412), 1);
+            CBaseView_OnInitialUpdate((CBaseView*)p);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 1132), 1);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 1412), 1);
         }
 
         static internal unsafe AFX_MSGMAP* CBackupView4_GetMessageMap(CBackupView4* p)
         {
-            return bcv();
+            return CBackupView4_GetThisMessageMap();
         }
 
         static internal unsafe void CBackupView5_DoDataExchange(CBackupView5* p, CDataExchange* pDX)
@@ -861,16 +861,16 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         static internal unsafe void CBackupView5_OnInitialUpdate(CBackupView5* p)
         {
-            cgp((CBaseView*)p);
-            bix((CBoldText*)((byte*)p + 808), 1);
-            bix((CBoldText*)((byte*)p + 948), 1);
+            CBaseView_OnInitialUpdate((CBaseView*)p);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 808), 1);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 948), 1);
             cgy((CBaseView*)p, (CEdit*)((byte*)p + 316));
             cgy((CBaseView*)p, (CEdit*)((byte*)p + 1844));
         }
 
         static internal unsafe AFX_MSGMAP* CBackupView5_GetMessageMap(CBackupView5* p)
         {
-            return bdf();
+            return CBackupView5_GetThisMessageMap();
         }
 
         static internal unsafe void CBackupView6_DoDataExchange(CBackupView6* p, CDataExchange* pDX)
@@ -893,26 +893,26 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         static internal unsafe void CBackupView6_OnInitialUpdate(CBackupView6* p)
         {
-            cgp((CBaseView*)p);
-            bix((CBoldText*)((byte*)p + 684), 1);
-            bix((CBoldText*)((byte*)p + 964), 1);
+            CBaseView_OnInitialUpdate((CBaseView*)p);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 684), 1);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 964), 1);
             cgy((CBaseView*)p, (CEdit*)((byte*)p + 332));
             cgy((CBaseView*)p, (CEdit*)((byte*)p + 1568));
         }
 
         static internal unsafe AFX_MSGMAP* CBackupView6_GetMessageMap(CBackupView6* p)
         {
-            return bdo();
+            return CBackupView6_GetThisMessageMap();
         }
 
         static internal unsafe void CBackupView7_OnInitialUpdate(CBackupView7* p)
         {
-            cgp((CBaseView*)p);
+            CBaseView_OnInitialUpdate((CBaseView*)p);
             // IDI_INFORMATION and IDI_ERROR
             *(HICON__**)((byte*)p + 200) = LoadIconW(null, (char*)32516);
             *(HICON__**)((byte*)p + 204) = LoadIconW(null, (char*)32513);
-            bix((CBoldText*)((byte*)p + 560), 1);
-            bix((CBoldText*)((byte*)p + 840), 1);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 560), 1);
+            CBoldText_SetBold((CBoldText*)((byte*)p + 840), 1);
             cgy((CBaseView*)p, (CEdit*)((byte*)p + 208));
             cgy((CBaseView*)p, (CEdit*)((byte*)p + 1212));
             cgy((CBaseView*)p, (CEdit*)((byte*)p + 1328));
@@ -935,17 +935,17 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
 
         static internal unsafe AFX_MSGMAP* CBackupView7_GetMessageMap(CBackupView7* p)
         {
-            return bdz();
+            return CBackupView7_GetThisMessageMap();
         }
 
         static internal unsafe void CBackupView7_OnButtonCancel(CBackupView7* p)
         {
-            bfd(*(CBackupWizard**)((byte*)p + 196));
+            CBackupWizard_OpenReportFile(*(CBackupWizard**)((byte*)p + 196));
         }
 
         static internal unsafe void CBackupView7_OnButtonDone(CBackupView7* p)
         {
-            bex(*(CBackupWizard**)((byte*)p + 196), 0);
+            CBackupWizard_Quit(*(CBackupWizard**)((byte*)p + 196), 0);
             // WM_CLOSE
             PostMessageW(*(HWND__**)((byte*)AfxGetMainWnd() + 32), 16u, 0u, 0);
         }
@@ -958,14 +958,14 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK
         {
             if ((*(int*)((byte*)ar + 24) & 1) == 0)
             {
-                cls(ar, *(uint*)((byte*)p + 8));
+                CArchive_WriteCount(ar, *(uint*)((byte*)p + 8));
             }
             else
             {
-                uint count = clr(ar);
-                bei(p, (int)count, -1);
+                uint count = CArchive_ReadCount(ar);
+                CArray_SetSize(p, (int)count, -1);
             }
-            bej(ar, *(void**)((byte*)p + 4), *(int*)((byte*)p + 8));
+            SerializeElements(ar, *(void**)((byte*)p + 4), *(int*)((byte*)p + 8));
         }
     }
 }
