@@ -36,7 +36,7 @@ Public Class DataContainerTests
   End Function
 
   <Fact>
-  Public Sub Job1_SchemaFromFileAndFromCode()
+  Public Sub SchemaFromFileAndFromCode()
     Dim proxy As BeansProxy = LoadSchema()
     Assert.Equal(2, proxy.BeanList.Length)
     Assert.Equal("Parts", proxy.BeanList(0).PropertyInfo(5).Name)
@@ -52,7 +52,7 @@ Public Class DataContainerTests
   End Sub
 
   <Fact>
-  Public Sub Job2_FactoryMakesTypedPropertiesWithDefaults()
+  Public Sub FactoryMakesTypedPropertiesWithDefaults()
     Dim device As Bean = BeanFactory.CreateInstanceByBeanName(LoadSchema(), "Device")
     Assert.Equal("Device", device.Name)
     Assert.Equal(New Object() {"Key", "Port", "Saved", "Registered", "Owner", "Parts"}, device.GetPropertyNames().Cast(Of Object).ToArray())
@@ -67,7 +67,7 @@ Public Class DataContainerTests
   End Sub
 
   <Fact>
-  Public Sub Job3_TypedReadsAndWrites()
+  Public Sub TypedReadsAndWrites()
     Dim device As Bean = BeanFactory.CreateInstanceByBeanName(LoadSchema(), "Device")
     Assert.True(device.SetValue("Port", "42"))
     Assert.Equal(42, device.GetValueAsInteger("Port"))
@@ -84,7 +84,7 @@ Public Class DataContainerTests
   End Sub
 
   <Fact>
-  Public Sub Job3_SetValueRulesOfEachProperty()
+  Public Sub SetValueRulesOfEachProperty()
     Dim int As New IntegerProperty("i", "", "5", "")
     Assert.False(int.SetValue("undefined"))
     Assert.False(int.SetValue(""))
@@ -124,7 +124,7 @@ Public Class DataContainerTests
   End Sub
 
   <Fact>
-  Public Sub Job4_CopyIsDeepAndEqualsComparesValues()
+  Public Sub CopyIsDeepAndEqualsComparesValues()
     Dim proxy As BeansProxy = LoadSchema()
     Dim device As Bean = MakeDevice(proxy)
     Dim copy As Bean = device.Copy()
@@ -147,7 +147,7 @@ Public Class DataContainerTests
   End Sub
 
   <Fact>
-  Public Sub Job5_XmlFileReadsBackEqual()
+  Public Sub XmlFileReadsBackEqual()
     Dim proxy As BeansProxy = LoadSchema()
     Dim device As Bean = MakeDevice(proxy)
     Dim file As String = TempFile("device.xml")
@@ -162,7 +162,7 @@ Public Class DataContainerTests
   End Sub
 
   <Fact>
-  Public Sub Job5_LoadXmlReadsWhatGetXmlWrites()
+  Public Sub LoadXmlReadsWhatGetXmlWrites()
     Dim device As Bean = MakeDevice(LoadSchema())
     Dim loaded As Bean = BeanFactory.CreateInstanceByBeanName(LoadSchema(), "Person")
     loaded.LoadXml(device.GetXml())
@@ -178,7 +178,7 @@ Public Class DataContainerTests
   End Sub
 
   <Fact>
-  Public Sub Job6_PasswordRoundTrip()
+  Public Sub PasswordRoundTrip()
     Dim proxy As BeansProxy = LoadSchema()
     Dim device As Bean = MakeDevice(proxy)
     Dim file As String = TempFile("pass.xml")
@@ -191,7 +191,7 @@ Public Class DataContainerTests
   End Sub
 
   <Fact>
-  Public Sub Job7_MachineKeyRoundTrip()
+  Public Sub MachineKeyRoundTrip()
     Dim proxy As BeansProxy = LoadSchema()
     Dim device As Bean = MakeDevice(proxy)
     Dim reg As New CRegistry("NIC")
@@ -217,7 +217,7 @@ Public Class DataContainerTests
   End Sub
 
   <Fact>
-  Public Sub Job8_EncryptAndDecryptFiles()
+  Public Sub EncryptAndDecryptFiles()
     Dim data As Byte() = Encoding.UTF8.GetBytes("<x>暗号 text</x>")
     Dim file As String = TempFile("crypt.bin")
     CCryptoControl.EncryptData(New MemoryStream(data), file, "key")
@@ -247,7 +247,7 @@ Public Class DataContainerTests
   End Sub
 
   <Fact>
-  Public Sub Job9_RegistryValuesAndSubKeys()
+  Public Sub RegistryValuesAndSubKeys()
     Dim reg As New CRegistry("Tests")
     Assert.False(reg.HasValue("v"))
     Assert.Null(reg.GetValue("v"))

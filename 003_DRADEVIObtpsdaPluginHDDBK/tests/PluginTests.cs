@@ -132,7 +132,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
         private readonly Host host = new Host();
 
         [Fact]
-        public void Job10_ExecuteLocksLaunchesAndEndsOnTheViewersExit()
+        public void ExecuteLocksLaunchesAndEndsOnTheViewersExit()
         {
             Assert.True(host.Action.Execute(null));
             Assert.Equal(new[] { "lock dev-1", "lock dev-2" }, host.TakeEvents());
@@ -144,7 +144,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
         }
 
         [Fact]
-        public void Job10_ExecuteRefusedWhileTheSameActionRuns()
+        public void ExecuteRefusedWhileTheSameActionRuns()
         {
             Assert.True(host.Action.Execute(null));
             host.TakeEvents();
@@ -157,7 +157,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
         }
 
         [Fact]
-        public void Job11_AnswersTheViewersCommands()
+        public void AnswersTheViewersCommands()
         {
             Assert.True(host.Action.Execute(null));
             host.TakeEvents();
@@ -204,7 +204,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
         }
 
         [Fact]
-        public void Job12_HostControlsReachTheRunningViewer()
+        public void HostControlsReachTheRunningViewer()
         {
             Assert.True(host.Action.Execute(null));
             host.Action.ChangeWindowState("Active");
@@ -246,7 +246,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
         }
 
         [Fact]
-        public void Job10_ARefusedLockReleasesTheLocksTakenBeforeIt()
+        public void ARefusedLockReleasesTheLocksTakenBeforeIt()
         {
             Host host = new Host();
             host.Action.OnDeviceInfoEditLock += (sender, e) => e.Result = e.Unlock || e.Key != "dev-2";
@@ -277,7 +277,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
         }
 
         [Fact]
-        public void Job13_ImportsTheOldVersionsDeviceList()
+        public void ImportsTheOldVersionsDeviceList()
         {
             Host host = new Host();
             Bean old = host.Devices[1].Copy();
@@ -311,7 +311,7 @@ namespace DRADEVIO.bt.psda.Plugin.HDDBK.Tests
         }
 
         [Fact]
-        public void Job14_DeleteAndTargetHooksAgree()
+        public void DeleteAndTargetHooksAgree()
         {
             Host host = new Host();
             StringCollection keys = new StringCollection();
