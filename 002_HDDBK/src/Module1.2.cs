@@ -18,10 +18,10 @@ internal unsafe partial class Module1
             bvv(p);
             CBkupUtilApp_OnWizardMessage(app, 2u, 0u, 0);
             KillTimer(*(int*)((nint)p + 32), 1u);
-            if (DRADEVIO.bt.psda.Plugin.HDDBK.V4CommandHelper.GetActionState((DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)0) != (DRADEVIO.bt.psda.Plugin.HDDBK.ActionState)0)
-                CBkupUtilApp_DisableWindow(app, (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)0);
-            if (DRADEVIO.bt.psda.Plugin.HDDBK.V4CommandHelper.GetActionState((DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)1) != (DRADEVIO.bt.psda.Plugin.HDDBK.ActionState)0)
-                CBkupUtilApp_DisableWindow(app, (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)1);
+            if (V4CommandHelper.GetActionState(V4Action.Backup) != ActionState.None)
+                CBkupUtilApp_DisableWindow(app, V4Action.Backup);
+            if (V4CommandHelper.GetActionState(V4Action.Restore) != ActionState.None)
+                CBkupUtilApp_DisableWindow(app, V4Action.Restore);
             CFrameWnd_OnClose((CFrameWnd*)p);
         }
     }
@@ -51,15 +51,15 @@ internal unsafe partial class Module1
         switch (lParam)
         {
             case 1:
-                azw(app, (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)(int)wParam);
+                azw(app, (V4Action)wParam);
                 break;
 
             case 2:
-                bac(app, (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)(int)wParam);
+                bac(app, (V4Action)wParam);
                 break;
 
             case 3:
-                bab(app, (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)(int)wParam);
+                bab(app, (V4Action)wParam);
                 break;
         }
         return 0;
@@ -73,7 +73,7 @@ internal unsafe partial class Module1
 
     internal unsafe static int bwa(CMainFrame* p, uint wParam, int lParam)
     {
-        azx(*(int*)((nint)AfxGetModuleState() + 4), (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)(*(int*)((nint)p + 280)));
+        azx(*(int*)((nint)AfxGetModuleState() + 4), (V4Action)(*(int*)((nint)p + 280)));
         return 0;
     }
 
@@ -81,7 +81,7 @@ internal unsafe partial class Module1
     {
         CBkupUtilApp* app = (CBkupUtilApp*)*(int*)((nint)AfxGetModuleState() + 4);
         if (baa(app) == 1)
-            azy(app, (DRADEVIO.bt.psda.Plugin.HDDBK.V4Action)(*(int*)((nint)p + 280)));
+            azy(app, (V4Action)(*(int*)((nint)p + 280)));
         return 0;
     }
 
@@ -165,14 +165,13 @@ internal unsafe partial class Module1
 
     internal unsafe static int CommStateCallback(tagMTCP_COMMSTATE* commstate)
     {
-        bool flag = true;
+        bool bContinue = true;
         AfxGetMainWnd();
-        CProcessCore* lastTickField = (CProcessCore*)((nint)m_pProcessCore + 1024);
-        int lastTick = *(int*)lastTickField;
-        uint lastTickValue = (uint)lastTick;
-        if (GetTickCount() - lastTickValue >= 450)
+        int* lastTickField = (int*)((nint)m_pProcessCore + 1024);
+        int lastTick = *lastTickField;
+        if (GetTickCount() - (uint)lastTick >= 450)
         {
-            *(int*)lastTickField = lastTick + 450;
+            *lastTickField = lastTick + 450;
             if (m_pConnectProgressDlg != null)
             {
                 int nextPos = SendMessageW(*(int*)((nint)m_pConnectProgressDlg + 304), 1032u, 0u, 0) + 1;
@@ -182,18 +181,18 @@ internal unsafe partial class Module1
             }
         }
         if (m_pConnectProgressDlg != null)
-            flag = CConnectProgressDlg_IsCanceled(m_pConnectProgressDlg) == 0;
-        return flag ? 1 : 0;
+            bContinue = CConnectProgressDlg_IsCanceled(m_pConnectProgressDlg) == 0;
+        return bContinue ? 1 : 0;
     }
 
     internal unsafe static int StatusCallback(int nStatus)
     {
-        bool flag = true;
+        bool bContinue = true;
         AfxGetMainWnd();
         *(int*)((nint)m_pProcessCore + 160) = nStatus;
         if (m_pConnectProgressDlg != null)
-            flag = CConnectProgressDlg_IsCanceled(m_pConnectProgressDlg) == 0;
-        return flag ? 1 : 0;
+            bContinue = CConnectProgressDlg_IsCanceled(m_pConnectProgressDlg) == 0;
+        return bContinue ? 1 : 0;
     }
 
     internal unsafe static int CBackupManager_Connect(CBackupManager* p, tagUTIL_MFPINFO* mi, char* pszPassword, int bSavePassword, int* nErrSec)
@@ -294,8 +293,8 @@ internal unsafe partial class Module1
 
     internal unsafe static void CProtectOffDlg_OnCancel(CProtectOffDlg* p)
     {
-        int num = *(int*)((nint)p + 160);
-        if (num != 1 && (num != 0 || CBkupUtilApp_AfxMessageBox(2016u, 36u, uint.MaxValue) == 6))
+        int mode = *(int*)((nint)p + 160);
+        if (mode != 1 && (mode != 0 || CBkupUtilApp_AfxMessageBox(2016u, 36u, uint.MaxValue) == 6))
             CDialog_OnCancel((CDialog*)p);
     }
 
@@ -412,9 +411,9 @@ internal unsafe partial class Module1
 
     internal unsafe static void CRestoreView2_OnRadioLocalPC(CRestoreView2* p)
     {
-        bool flag = SendMessageW(*(int*)((nint)p + 264), 240u, 0u, 0) == 1;
-        CWnd_EnableWindow((CWnd*)((nint)p + 1240), flag ? 1 : 0);
-        CWnd_EnableWindow((CWnd*)((nint)p + 1356), flag ? 1 : 0);
+        bool bChecked = SendMessageW(*(int*)((nint)p + 264), 240u, 0u, 0) == 1;
+        CWnd_EnableWindow((CWnd*)((nint)p + 1240), bChecked ? 1 : 0);
+        CWnd_EnableWindow((CWnd*)((nint)p + 1356), bChecked ? 1 : 0);
     }
 
     internal unsafe static void CRestoreView3_DoDataExchange(CRestoreView3* p, CDataExchange* pDX)
@@ -563,7 +562,7 @@ internal unsafe partial class Module1
     internal unsafe static int CRestoreWizard_Next(CRestoreWizard* p)
     {
         int result;
-        switch ((int)CViewManager_GetCurrentViewID(*(int*)((nint)p + 28)) - 59656)
+        switch ((int)CViewManager_GetCurrentViewID(*(int*)((nint)p + 28)) - (int)UTIL_VIEWID.VIEWID_RESTORE1)
         {
             case 0:
                 result = CRestoreWizard_NextFromView1(p, 1);
@@ -711,8 +710,8 @@ internal unsafe partial class Module1
                 ptr++;
             }while (*(ushort*)ptr != (ushort)0);
         }
-        int num = (int)((nint)ptr - (nint)pszPath) >> 1;
-        return (num <= 0) ? '\0' : (char)*(ushort*)(num * 2 + (nint)pszPath - 2);
+        int length = (int)((nint)ptr - (nint)pszPath) >> 1;
+        return (length <= 0) ? '\0' : (char)*(ushort*)(length * 2 + (nint)pszPath - 2);
     }
 
     internal unsafe static int FormatSizeKB(uint dwKiroByte, ATL.CStringW* strSpace, uint lcLocale, int nRounding) => FormatByteSize(dwKiroByte * 1024L, strSpace, 1, lcLocale, nRounding);

@@ -77,13 +77,7 @@ internal partial class Module1 {
             now = uint.MaxValue - start + now;
             *(int*)((nint)p + 16) = 0;
         }
-        int expired;
-        if ((uint)((int)now - *(int*)((nint)p + 16)) < timeoutMs) {
-            expired = 0;
-        } else {
-            expired = 1;
-        }
-        return expired;
+        return (uint)((int)now - *(int*)((nint)p + 16)) < timeoutMs ? 0 : 1;
 }
     internal static unsafe int CAutoProtectInfo_SetNewPasswd(CAutoProtectInfo* p, sbyte* pszNewPasswd) {
         if (*(int*)((nint)p + 8) != 1) {
@@ -194,13 +188,13 @@ internal partial class Module1 {
         return 1;
 }
     internal static unsafe int CAppData_UpdateMfpList(CAppData* p, tagUTIL_MFPINFOEX* pInfoEx) {
-        CAppData* mfpList = (CAppData*)((nint)p + 64);
-        blr((CMfpInfoList*)mfpList, 0);
-        bls((CMfpInfoList*)mfpList, pInfoEx);
-        if (bln((CMfpInfoList*)mfpList, 0) >= 2) {
-            blt((CMfpInfoList*)mfpList, 0);
+        CMfpInfoList* mfpList = (CMfpInfoList*)((nint)p + 64);
+        blr(mfpList, 0);
+        bls(mfpList, pInfoEx);
+        if (bln(mfpList, 0) >= 2) {
+            blt(mfpList, 0);
         }
-        blw((CMfpInfoList*)mfpList, 0);
+        blw(mfpList, 0);
         return 1;
 }
     internal static unsafe int bog(CAppData* p) {
@@ -327,13 +321,7 @@ internal partial class Module1 {
         *(int*)((nint)p + 28) = bTrace;
 }
     internal static unsafe int CDeviceManager_IsSupportedVersion(CDeviceManager* p, int nMajorVer, int nMinorVer) {
-        int supported;
-        if (nMajorVer >= 4) {
-            supported = 1;
-        } else {
-            supported = 0;
-        }
-        return supported;
+        return nMajorVer >= 4 ? 1 : 0;
 }
     internal static unsafe int CDeviceManager_SetUnitList(CDeviceManager* p, CDevUnitList* pUnitList) {
         if (pUnitList == null) {
